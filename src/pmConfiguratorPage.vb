@@ -1,0 +1,236 @@
+Imports SldWorks
+Imports SwConst
+
+''' <summary>
+''' Builds the "Publish to telveTro" page: a project info group, then one row of controls per design
+''' variable, or a warning label when there are none.
+''' </summary>
+Public Class pmConfiguratorPage
+
+    Private iSwApp As SldWorks.SldWorks
+    Private userAddin As SwAddin
+    Private handler As phConfigurator
+
+    Private ppage As SldWorks.PropertyManagerPage2
+
+    ''' <summary>
+    ''' tdesignvars(i) is the design variable shown in row i, so index i in every control array
+    ''' refers to the same variable.
+    ''' </summary>
+    Public tdesignvars() As c3D_DesignVariable
+
+#Region "Group1 Property Manager Controls"
+
+    Private group1 As PropertyManagerPageGroup
+
+    Private group1ID As Integer = 0
+
+    Public lblProjectName As PropertyManagerPageLabel
+    Private lblProjectNameID As Integer = 1
+
+    Public lblProjectDesc As PropertyManagerPageLabel
+    Private lblProjectDescID As Integer = 2
+
+    Public btnCheckName As PropertyManagerPageButton
+    Private btnCheckNameID As Integer = 3
+
+    Public btnPublish As PropertyManagerPageButton
+    Private btnPublishID As Integer = 4
+
+#End Region
+
+#Region "Group2 Property Manager Controls"
+
+    Public group2 As PropertyManagerPageGroup
+    Private group2ID As Integer = 4
+
+    'Property Names
+    Public lblPropName() As PropertyManagerPageLabel
+    Private lblPropNameID() As Integer
+
+    'Property Current Values
+    Public lblPropCurVal() As PropertyManagerPageLabel
+    Private lblPropCurValID() As Integer
+
+    'Property Min Values
+    Public txtPropMin() As PropertyManagerPageTextbox
+    Private txtPropMinID() As Integer
+
+    'Property Max Values
+    Public txtPropMax() As PropertyManagerPageTextbox
+    Private txtPropMaxID() As Integer
+
+    'Property Step Values
+    Public txtPropStep() As PropertyManagerPageTextbox
+    Private txtPropStepID() As Integer
+
+    'Property qty Designs
+    Public lblQtyDesigns() As PropertyManagerPageLabel
+    Private lblQtyDesignsID() As Integer
+
+    Public lblCurvalLabel() As PropertyManagerPageLabel
+    Private lblCurvalLabelID() As Integer
+
+    Public lblMinvalLabel() As PropertyManagerPageLabel
+    Private lblMinvalLabelID() As Integer
+
+    Public lblMaxvalLabel() As PropertyManagerPageLabel
+    Private lblMaxvalLabelID() As Integer
+
+    Public lblStepSizeLabel() As PropertyManagerPageLabel
+    Private lblStepSizeLabelID() As Integer
+
+    Public lblError As PropertyManagerPageLabel
+
+#End Region
+
+    Public Sub New()
+
+    End Sub
+
+    Public Sub Init(ByVal sw As SldWorks.SldWorks, ByVal addin As SwAddin)
+        iSwApp = sw
+        userAddin = addin
+
+        Call CreatePage()
+        Call AddControls()
+
+    End Sub
+
+    Public Sub Show()
+        ' The captions are refreshed on each Show because the labels were created with the project
+        ' name and description as they were at Init.
+        lblProjectName.Caption = userAddin.wwproject.Name
+        lblProjectDesc.Caption = userAddin.wwproject.Description
+        ppage.Show()
+    End Sub
+
+    Public Sub CreatePage()
+        handler = New phConfigurator
+        ' The page passes itself so the handler can reach the row controls and tdesignvars.
+        handler.Init(iSwApp, userAddin, Me)
+
+        Dim options As Integer = swPropertyManagerOptions_e.swPropertyManagerOptions_OkayButton Or
+                                 swPropertyManagerOptions_e.swPropertyManagerOptions_CancelButton
+        Dim errors As Integer
+        ppage = iSwApp.CreatePropertyManagerPage("Publish to telveTro", options, handler, errors)
+    End Sub
+
+    Public Sub AddControls()
+        Dim swControlType_e As Integer
+        Dim swAlign_e As Integer
+        Dim opts As Integer
+
+        Dim controlType As Integer
+        Dim align As Integer
+        Dim options As Integer
+
+        '''''''''''''''''''''''''''''''''''''''''''''Group 1'''''''''''''''''''''''''''''''''''''
+
+        swControlType_e = swPropertyManagerPageControlType_e.swControlType_Label
+        swAlign_e = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        opts = CInt(swAddGroupBoxOptions_e.swGroupBoxOptions_Visible) +
+               CInt(swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded)
+
+        group1 = ppage.AddGroupBox(group1ID, "Project Info", opts)
+
+        controlType = CInt(swControlType_e)
+        align = CInt(swAlign_e)
+        options = CInt(swAddControlOptions_e.swControlOptions_Visible) + CInt(swAddControlOptions_e.swControlOptions_Enabled)
+        lblProjectName = group1.AddControl(lblProjectNameID, controlType, userAddin.wwproject.Name, align, options, "")
+
+        controlType = CInt(swControlType_e)
+        align = CInt(swAlign_e)
+        options = CInt(swAddControlOptions_e.swControlOptions_Visible) + CInt(swAddControlOptions_e.swControlOptions_Enabled)
+
+        lblProjectDesc = group1.AddControl(lblProjectDescID, controlType, userAddin.wwproject.Description, align,
+                                            options, "")
+
+        ''''''''''''''''''''''''''Group 2'''''''''''''''''''''''''''''''''''''''''''
+        swControlType_e = swPropertyManagerPageControlType_e.swControlType_Label
+        swAlign_e = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        opts = CInt(swAddGroupBoxOptions_e.swGroupBoxOptions_Visible) +
+               CInt(swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded)
+
+        group2 = ppage.AddGroupBox(group2ID, "Configuration Settings", opts)
+
+        Dim i As Integer = 0
+        ' DesignVariables(True) is fetched again for the loop. If it returns an empty but
+        ' non-Nothing list, no rows are added, but Publish is still added and lblError is not.
+        If userAddin.wwproject.DesignVariables(True) IsNot Nothing Then ' there are design variables
+            For Each designvar As c3D_DesignVariable In userAddin.wwproject.DesignVariables(True)
+                ' increment collections to hold design variable settings
+                If lblPropNameID Is Nothing Then
+                    ReDim lblPropName(0), lblPropCurVal(0), txtPropMin(0), txtPropMax(0), txtPropStep(0),
+                        lblQtyDesigns(0)
+                    ReDim Preserve lblCurvalLabel(0), lblMinvalLabel(0), lblMaxvalLabel(0), lblStepSizeLabel(0)
+
+                    ReDim lblPropNameID(0), lblPropCurValID(0), txtPropMinID(0), txtPropMaxID(0), txtPropStepID(0),
+                        lblQtyDesignsID(0)
+                    ReDim Preserve lblCurvalLabelID(0), lblMinvalLabelID(0), lblMaxvalLabelID(0),
+                        lblStepSizeLabelID(0)
+                    ReDim tdesignvars(0)
+                Else
+                    ReDim Preserve lblPropName(i), lblPropCurVal(i), txtPropMin(i), txtPropMax(i), txtPropStep(i),
+                        lblQtyDesigns(i), lblCurvalLabel(i), lblMinvalLabel(i), lblMaxvalLabel(i),
+                        lblStepSizeLabel(i)
+                    ReDim Preserve lblPropNameID(i), lblPropCurValID(i), txtPropMinID(i), txtPropMaxID(i),
+                        txtPropStepID(i),
+                        lblQtyDesignsID(i), lblCurvalLabelID(i), lblMinvalLabelID(i), lblMaxvalLabelID(i),
+                        lblStepSizeLabelID(i)
+                    ReDim Preserve tdesignvars(i)
+                End If
+
+                ' Each kind of control gets its own block of 100 IDs. For example, row 3 gets 203,
+                ' 303, 403, 503, 603 and 703. More than 100 rows would make the blocks overlap.
+                lblPropNameID(i) = 200 + i
+                lblPropCurValID(i) = 300 + i
+                txtPropMinID(i) = 400 + i
+                txtPropMaxID(i) = 500 + i
+                txtPropStepID(i) = 600 + i
+                lblQtyDesignsID(i) = 700 + i
+                tdesignvars(i) = designvar
+
+                swControlType_e = swPropertyManagerPageControlType_e.swControlType_Label
+                swAlign_e = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+                opts = CInt(swAddControlOptions_e.swControlOptions_Visible) +
+                       CInt(swAddControlOptions_e.swControlOptions_Enabled)
+
+                controlType = CInt(swControlType_e)
+                align = CInt(swAlign_e)
+                options = CInt(opts)
+                ' Controls show in the order they are added, so each row reads name, current
+                ' value, minimum, maximum, step, then quantity.
+                lblPropName(i) = group2.AddControl(lblPropNameID(i), controlType, designvar.Name, align, options, "")
+
+                lblCurvalLabel(i) = group2.AddControl(lblCurvalLabelID(i), 1, "Current Value", 1, 3, "")
+                lblPropCurVal(i) = group2.AddControl(lblPropCurValID(i), 1, designvar.CurValue, 1, 3, "")
+                lblMinvalLabel(i) = group2.AddControl(lblMinvalLabelID(i), 1, "Minimum Value", 1, 3, "")
+                ' The text boxes open with the variable's values as they were when the page was
+                ' built. Edits on the page do not change designvar.
+                txtPropMin(i) = group2.AddControl(txtPropMinID(i), 5, designvar.ValueMin, 1, 3, "")
+                lblMaxvalLabel(i) = group2.AddControl(lblMaxvalLabelID(i), 1, "Maximum Value", 1, 3, "")
+                txtPropMax(i) = group2.AddControl(txtPropMaxID(i), 5, designvar.ValueMax, 1, 3, "")
+                lblStepSizeLabel(i) = group2.AddControl(lblStepSizeLabelID(i), 1, "Step Size", 1, 3, "")
+                txtPropStep(i) = group2.AddControl(txtPropStepID(i), 5, designvar.StepSize, 1, 3, "")
+                lblQtyDesigns(i) = group2.AddControl(lblQtyDesignsID(i), 1, designvar.QtySteps, 1, 3, "")
+                ' i counts the rows added so far and is the index for the next row.
+                i += 1
+            Next
+            ' Publish is added once, after the loop, so it sits below the last variable's row.
+            btnPublish = group2.AddControl(btnPublishID, 3, "Publish", 1, 3, "")
+        Else ' no design variables, warn user.
+            ' In this case btnPublish and tdesignvars stay Nothing, so code that uses them must
+            ' allow for that.
+            lblError = group2.AddControl(999, 1, "(create Design Variables before Publishing)", 1, 3, "")
+
+        End If
+    End Sub
+
+    Public Sub LoadConfigurableSettings()
+
+
+    End Sub
+
+
+End Class
