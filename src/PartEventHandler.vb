@@ -16,13 +16,13 @@ Public Class PartEventHandler
         iSwApp = sw
     End Function
 
-    Public Function PartDoc_DestroyNotify() As Integer
+    Public Function PartDoc_DestroyNotify() As Integer Handles iPart.DestroyNotify
         ' This runs when the part closes. Detaching stops further events reaching the closed
         ' document's handler.
         DetachEventHandlers()
     End Function
 
-    Public Function PartDoc_NewSelectionNotify() As Integer
+    Public Function PartDoc_NewSelectionNotify() As Integer Handles iPart.NewSelectionNotify
 
     End Function
 

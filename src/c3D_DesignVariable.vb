@@ -41,6 +41,13 @@ Partial Public Class c3D_DesignVariable
         SubmitValueToModel()
     End Sub
 
+    ''' <summary>
+    ''' Writes the value back into its equation, as "Width" = 40.
+    ''' </summary>
+    Public Sub SubmitValueToModel()
+        teqmgr.Equation(teqnum) = Chr(34) & Trim(tname) & Chr(34) & " = " & tval
+    End Sub
+
     Public Sub SaveToSWFile()
         tproject.SaveDataToSWFile()
     End Sub
@@ -172,8 +179,8 @@ Partial Public Class c3D_DesignVariable
     ''' <summary>
     ''' The name is the left side of "=" with double quotes removed and spaces kept, so "Width" =
     ''' 40' gives the name "Width " and the value 40. On the right side, quotes and spaces are
-    ''' dropped and each apostrophe stores the text before it as the value. With no apostrophe, the
-    ''' value is left unchanged.
+    ''' dropped and each apostrophe stores the text before it as the value; text left at the end is
+    ''' the value too, so "Width" = 40 gives 40.
     ''' </summary>
     Public Sub BuildPropertyFromEquationString(ByVal equationstring As String, ByVal equationmanager_number As Integer)
         Dim eqstring As String
@@ -201,6 +208,7 @@ Partial Public Class c3D_DesignVariable
                 eqstring += eqchar
             End If
         Next
+        If eqstring <> "" Then tval = eqstring
         teqnum = equationmanager_number
     End Sub
 

@@ -26,6 +26,11 @@ Public Class c3D_MaterialsGroup
         End If
     End Sub
 
+    Public Sub RemoveMaterial(ByVal materialname As String)
+        If Materials Is Nothing Then Exit Sub
+        Materials = Materials.Where(Function(m) m.Name <> materialname).ToArray()
+    End Sub
+
     Public Function SearchByName(ByRef materialname As String) As c3D_Material()
         Dim materials_returned() As c3D_Material = Nothing
         If Materials Is Nothing Then Return materials_returned

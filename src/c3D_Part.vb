@@ -400,7 +400,7 @@ Public Class c3D_Part
         swConfig = swConfigMgr.ActiveConfiguration
         swRootComp = swConfig.GetRootComponent3(True)
 
-        nPartOrig = Timer
+        nPartOrig = DateAndTime.Timer
         Debug.Print("File = " & swModel.GetPathName)
 
         '''''get info for the current configuration
@@ -411,7 +411,7 @@ Public Class c3D_Part
             TraverseComponent(swRootComp, nLevel)
         End If
 
-        nPartAfterInPlace = Timer
+        nPartAfterInPlace = DateAndTime.Timer
         Dim dTimeToInplace As Double
         dTimeToInplace = nPartAfterInPlace - nPartOrig
         Debug.Print("Time = " & dTimeToInplace & " sec")

@@ -115,7 +115,7 @@ Public Class c3D_Project
     ReadOnly Property QtyVariables(Optional ByVal toplevelonly As Boolean = True) As Integer
         Get
             Dim tvarcount As Integer = 0
-
+            If Not DesignVariables(toplevelonly) Is Nothing Then tvarcount = DesignVariables(toplevelonly).Length
             Return tvarcount
         End Get
     End Property

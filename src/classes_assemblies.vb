@@ -248,6 +248,12 @@ Done:
     Public ReadOnly Property QtyAssemblies(Optional ByVal toplevelonly As Boolean = True) As Integer
         Get
             Dim tqty As Integer = 0
+            ' Each sub-assembly counts once, with its own sub-assemblies at every level.
+            If tsubassemblies IsNot Nothing Then
+                For Each sa As c3D_Assembly In tsubassemblies
+                    tqty += 1 + sa.QtyAssemblies
+                Next
+            End If
             Return tqty
         End Get
     End Property

@@ -63,7 +63,6 @@ Partial Class frmReconcileMaterials
         Me.cmdDeleteSW.TabIndex = 7
         Me.cmdDeleteSW.Text = "Delete"
         Me.cmdDeleteSW.UseVisualStyleBackColor = True
-        Me.cmdDeleteSW.Visible = False
         '
         'trvSW
         '
@@ -108,7 +107,6 @@ Partial Class frmReconcileMaterials
         Me.cmdDeleteC3D.TabIndex = 6
         Me.cmdDeleteC3D.Text = "Delete"
         Me.cmdDeleteC3D.UseVisualStyleBackColor = True
-        Me.cmdDeleteC3D.Visible = False
         '
         'trvC3D
         '
@@ -130,7 +128,6 @@ Partial Class frmReconcileMaterials
         Me.cmdDownload.TabIndex = 5
         Me.cmdDownload.Text = "<<  Download Selected Material(s)"
         Me.cmdDownload.UseVisualStyleBackColor = True
-        Me.cmdDownload.Visible = False
         '
         'Button1
         '

@@ -339,26 +339,100 @@ Public Class frmReconcileMaterials
 
     End Sub
 
+    ''' <summary>
+    ''' Each checked telveTro material goes into the SolidWorks database and group of the same
+    ''' names, replacing a material of its name; the databases touched are saved.
+    ''' </summary>
     Private Sub cmdDownload_Click(sender As Object, e As EventArgs) Handles cmdDownload.Click
+
+        Dim touched As New List(Of c3D_MaterialsDatabase)
+        For Each dbase_node As TreeNode In Me.trvC3D.Nodes
+            For Each group_node As TreeNode In dbase_node.Nodes
+                For Each mat_node As TreeNode In group_node.Nodes
+                    If mat_node.Checked = True Then
+                        Dim c3dmat As c3D_Material = FindGroup(Me.c3dmats, dbase_node.Text, group_node.Text).ReturnByName(mat_node.Text)
+                        Dim swgroup As c3D_MaterialsGroup = FindGroup(Me.swmats, dbase_node.Text, group_node.Text)
+                        swgroup.RemoveMaterial(mat_node.Text)
+                        swgroup.AddMaterial(c3dmat)
+                        If Not touched.Contains(swgroup.ParentDatabase) Then touched.Add(swgroup.ParentDatabase)
+                    End If
+                Next
+            Next
+        Next
+        For Each swdbase As c3D_MaterialsDatabase In touched
+            swdbase.SaveToDesktop(Me.userAddin)
+        Next
+        LoadMaterials()
+
+    End Sub
+
+    ''' <summary>
+    ''' Checked materials leave their SolidWorks group and the databases touched are saved.
+    ''' </summary>
+    Private Sub cmdDeleteSW_Click(sender As Object, e As EventArgs) Handles cmdDeleteSW.Click
+
+        Dim touched As New List(Of c3D_MaterialsDatabase)
+        For Each dbase_node As TreeNode In Me.trvSW.Nodes
+            For Each group_node As TreeNode In dbase_node.Nodes
+                For Each mat_node As TreeNode In group_node.Nodes
+                    If mat_node.Checked = True Then
+                        Dim swgroup As c3D_MaterialsGroup = FindGroup(Me.swmats, dbase_node.Text, group_node.Text)
+                        swgroup.RemoveMaterial(mat_node.Text)
+                        If Not touched.Contains(swgroup.ParentDatabase) Then touched.Add(swgroup.ParentDatabase)
+                    End If
+                Next
+            Next
+        Next
+        For Each swdbase As c3D_MaterialsDatabase In touched
+            swdbase.SaveToDesktop(Me.userAddin)
+        Next
+        LoadMaterials()
+
+    End Sub
+
+    ''' <summary>
+    ''' The server deletes each checked material (a material node's tag is its GUID), then the list
+    ''' updates from the server.
+    ''' </summary>
+    Private Sub cmdDeleteC3D_Click(sender As Object, e As EventArgs) Handles cmdDeleteC3D.Click
 
         For Each dbase_node As TreeNode In Me.trvC3D.Nodes
             For Each group_node As TreeNode In dbase_node.Nodes
                 For Each mat_node As TreeNode In group_node.Nodes
                     If mat_node.Checked = True Then
+                        Me.userAddin.wwconn.DownloadURL("https://api.telvetro.com/SolidWorks/4_2/material/delete_material.php?userid=" &
+                            Me.userAddin.wwconn.UserID & "&g=" & System.Web.HttpUtility.UrlEncode(mat_node.Tag))
                     End If
                 Next
             Next
         Next
+        UpdateFromServer(Nothing, Nothing)
 
     End Sub
 
-    Private Sub cmdDeleteSW_Click(sender As Object, e As EventArgs) Handles cmdDeleteSW.Click
-
-    End Sub
-
-    Private Sub cmdDeleteC3D_Click(sender As Object, e As EventArgs) Handles cmdDeleteC3D.Click
-
-    End Sub
+    ''' <summary>
+    ''' The group of those names in the collection; a missing database (saved beside the first one)
+    ''' or group is added.
+    ''' </summary>
+    Private Function FindGroup(ByVal mats As c3D_MaterialsDatabaseCollection, ByVal dbasename As String, ByVal groupname As String) As c3D_MaterialsGroup
+        Dim mdbase As c3D_MaterialsDatabase = Nothing
+        If mats.MaterialsDatabases IsNot Nothing Then mdbase = mats.MaterialsDatabases.FirstOrDefault(Function(d) d.Name = dbasename)
+        If mdbase Is Nothing Then
+            mdbase = New c3D_MaterialsDatabase With {.Name = dbasename}
+            If mats.MaterialsDatabases IsNot Nothing Then
+                Dim first As String = mats.MaterialsDatabases(0).fullfilename
+                mdbase.fullfilename = Mid(first, 1, InStrRev(first, "\")) & dbasename & ".sldmat"
+            End If
+            mats.AddDatabase(mdbase)
+        End If
+        Dim mgroup As c3D_MaterialsGroup = Nothing
+        If mdbase.MaterialsGroups IsNot Nothing Then mgroup = mdbase.MaterialsGroups.FirstOrDefault(Function(g) g.GroupName = groupname)
+        If mgroup Is Nothing Then
+            mgroup = New c3D_MaterialsGroup With {.GroupName = groupname}
+            mdbase.AddMaterialsGroup(mgroup)
+        End If
+        Return mgroup
+    End Function
 
     Private Sub trvSW_AfterCheck(sender As Object, e As TreeViewEventArgs) Handles trvSW.AfterCheck
 

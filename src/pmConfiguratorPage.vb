@@ -227,9 +227,17 @@ Public Class pmConfiguratorPage
         End If
     End Sub
 
+    ''' <summary>
+    ''' Takes each row's min, max and step boxes into its design variable; the value in the model
+    ''' becomes the default to return to after publishing.
+    ''' </summary>
     Public Sub LoadConfigurableSettings()
-
-
+        For i As Integer = 0 To UBound(tdesignvars)
+            tdesignvars(i).ValueMin = txtPropMin(i).Text
+            tdesignvars(i).ValueMax = txtPropMax(i).Text
+            tdesignvars(i).StepSize = txtPropStep(i).Text
+            tdesignvars(i).ValueDefault = tdesignvars(i).CurValue
+        Next
     End Sub
 
 
