@@ -61,7 +61,7 @@ Public Class Harness
 
     ''' <summary>What the service's page for a model lists.</summary>
     Public Function ModelPage(ByVal link As String) As String
-        Return New Net.WebClient().DownloadString(link)
+        Return Net.WebUtility.HtmlDecode(New Net.WebClient().DownloadString(link))
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
