@@ -207,7 +207,7 @@ Public Class pmConfiguratorPage
                 lblPropCurVal(i) = group2.AddControl(lblPropCurValID(i), 1, designvar.CurValue, 1, 3, "")
                 lblMinvalLabel(i) = group2.AddControl(lblMinvalLabelID(i), 1, "Minimum Value", 1, 3, "")
                 ' The text boxes open with the variable's values as they were when the page was
-                ' built. Edits on the page do not change designvar.
+                ' built. Edits on the page reach designvar through LoadConfigurableSettings.
                 txtPropMin(i) = group2.AddControl(txtPropMinID(i), 5, designvar.ValueMin, 1, 3, "")
                 lblMaxvalLabel(i) = group2.AddControl(lblMaxvalLabelID(i), 1, "Maximum Value", 1, 3, "")
                 txtPropMax(i) = group2.AddControl(txtPropMaxID(i), 5, designvar.ValueMax, 1, 3, "")

@@ -42,10 +42,11 @@ Namespace SldWorks
         End Function
 
         Public Function Show() As Integer
-            window = New Form With {.Text = Title, .Size = New Size(320, 520), .StartPosition = FormStartPosition.Manual, .Location = New Point(20, 60)}
+            window = New Form With {.Text = Title, .Size = New Size(320, 700), .StartPosition = FormStartPosition.Manual, .Location = New Point(20, 60)}
             Dim flow As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .FlowDirection = FlowDirection.TopDown, .WrapContents = False, .AutoScroll = True}
-            If (pageOptions And 1) <> 0 Then flow.Controls.Add(NewButton("OK", Sub() Close(True)))
-            If (pageOptions And 2) <> 0 Then flow.Controls.Add(NewButton("Cancel", Sub() Close(False)))
+            Dim closing As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 34}
+            If (pageOptions And 1) <> 0 Then closing.Controls.Add(NewButton("OK", Sub() Close(True)))
+            If (pageOptions And 2) <> 0 Then closing.Controls.Add(NewButton("Cancel", Sub() Close(False)))
             For Each group As PropertyManagerPageGroup In groups
                 flow.Controls.Add(New Label With {.Text = group.Caption, .AutoSize = True, .Font = New Font(window.Font, FontStyle.Bold)})
                 For Each item As PropertyManagerPageControl In group.Controls
@@ -53,6 +54,7 @@ Namespace SldWorks
                 Next
             Next
             window.Controls.Add(flow)
+            window.Controls.Add(closing)
             AddHandler window.FormClosed, Sub() If app.ActivePage Is Me Then Close(False)
             app.ActivePage = Me
             window.Show()
