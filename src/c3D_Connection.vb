@@ -42,33 +42,33 @@ Public Class c3D_Connection
         Return Split(Split(reply, "<" & name & ">")(1), "</" & name & ">")(0)
     End Function
 
-    ''' <summary>Signs in and fills the account's fields; a refused or failed sign-in leaves nobody signed in.</summary>
+    ''' <summary>Signs in and fills the account's fields; a refused or failed sign-in changes nothing.</summary>
     Public Function Login(ByVal loginemail As String, ByVal password As String) As Boolean
-        SignOut()
+        Dim reply As String
         Try
-            Dim reply As String
             Using client As New Net.WebClient
                 Dim values As New Specialized.NameValueCollection From {{"email", loginemail}, {"password", password}}
                 reply = Text.Encoding.UTF8.GetString(client.UploadValues(ServiceAddress("https://api.telvetro.com/SolidWorks/4_2/user/login.php"), values))
             End Using
-            UserID = Tag(reply, "user_id")
-            Email = Tag(reply, "email")
-            Firstname = Tag(reply, "firstname")
-            Lastname = Tag(reply, "lastname")
-            NameTag = Tag(reply, "nametag")
-            MemberSince = Tag(reply, "member_since")
-            RegistrationLevel = Tag(reply, "registration_level")
-            Status = Tag(reply, "status")
-            Activation = Tag(reply, "activation") = "1"
-            QuotaProjects = Tag(reply, "quota_projects")
-            QuotaConfigurations = Tag(reply, "quota_configurations")
-            Update_ExistingProjects()
-            LoggedIn = True
         Catch ex As Exception
             Debug.Print(ex.Message)
-            SignOut()
+            Return False
         End Try
-        Return LoggedIn
+        If Not reply.Contains("<user_id>") Then Return False
+        UserID = Tag(reply, "user_id")
+        Email = Tag(reply, "email")
+        Firstname = Tag(reply, "firstname")
+        Lastname = Tag(reply, "lastname")
+        NameTag = Tag(reply, "nametag")
+        MemberSince = Tag(reply, "member_since")
+        RegistrationLevel = Tag(reply, "registration_level")
+        Status = Tag(reply, "status")
+        Activation = Tag(reply, "activation") = "1"
+        QuotaProjects = Tag(reply, "quota_projects")
+        QuotaConfigurations = Tag(reply, "quota_configurations")
+        Update_ExistingProjects()
+        LoggedIn = True
+        Return True
     End Function
 
     Public Sub SignOut()
