@@ -171,11 +171,13 @@ Public Class SwAddin
         PublishSuccess.Close()
     End Sub
 
-    ''' <summary>Reloads what belongs to the signed-in account: its materials and its projects.</summary>
+    ''' <summary>
+    ''' Reloads what belongs to the signed-in account: its materials into the local cache (its
+    ''' projects came with the sign-in).
+    ''' </summary>
     Public Sub ReloadAfterLogin()
         Dim c3dmats As New c3D_MaterialsDatabaseCollection
         c3dmats.LoadFromC3D(wwconn)
-        wwconn.Update_ExistingProjects()
     End Sub
 
     Public Sub SetStatusBarText(ByVal text As String)

@@ -351,18 +351,12 @@ Public Class frmReconcileMaterials
                 For Each mat_node As TreeNode In group_node.Nodes
                     If mat_node.Checked = True Then
                         Dim c3dmat As c3D_Material = FindGroup(Me.c3dmats, dbase_node.Text, group_node.Text).ReturnByName(mat_node.Text)
-                        Dim swgroup As c3D_MaterialsGroup = FindGroup(Me.swmats, dbase_node.Text, group_node.Text)
-                        swgroup.RemoveMaterial(mat_node.Text)
-                        swgroup.AddMaterial(c3dmat)
-                        If Not touched.Contains(swgroup.ParentDatabase) Then touched.Add(swgroup.ParentDatabase)
+                        RemoveFromSW(dbase_node.Text, group_node.Text, mat_node.Text, touched).AddMaterial(c3dmat)
                     End If
                 Next
             Next
         Next
-        For Each swdbase As c3D_MaterialsDatabase In touched
-            swdbase.SaveToDesktop(Me.userAddin)
-        Next
-        LoadMaterials()
+        SaveAndReload(touched)
 
     End Sub
 
@@ -375,18 +369,11 @@ Public Class frmReconcileMaterials
         For Each dbase_node As TreeNode In Me.trvSW.Nodes
             For Each group_node As TreeNode In dbase_node.Nodes
                 For Each mat_node As TreeNode In group_node.Nodes
-                    If mat_node.Checked = True Then
-                        Dim swgroup As c3D_MaterialsGroup = FindGroup(Me.swmats, dbase_node.Text, group_node.Text)
-                        swgroup.RemoveMaterial(mat_node.Text)
-                        If Not touched.Contains(swgroup.ParentDatabase) Then touched.Add(swgroup.ParentDatabase)
-                    End If
+                    If mat_node.Checked = True Then RemoveFromSW(dbase_node.Text, group_node.Text, mat_node.Text, touched)
                 Next
             Next
         Next
-        For Each swdbase As c3D_MaterialsDatabase In touched
-            swdbase.SaveToDesktop(Me.userAddin)
-        Next
-        LoadMaterials()
+        SaveAndReload(touched)
 
     End Sub
 
@@ -408,6 +395,27 @@ Public Class frmReconcileMaterials
         Next
         UpdateFromServer(Nothing, Nothing)
 
+    End Sub
+
+    ''' <summary>
+    ''' Takes the material of that name out of its SolidWorks group, whose database joins the ones
+    ''' touched; returns the group.
+    ''' </summary>
+    Private Function RemoveFromSW(ByVal dbasename As String, ByVal groupname As String, ByVal materialname As String, ByVal touched As List(Of c3D_MaterialsDatabase)) As c3D_MaterialsGroup
+        Dim swgroup As c3D_MaterialsGroup = FindGroup(Me.swmats, dbasename, groupname)
+        swgroup.RemoveMaterial(materialname)
+        If Not touched.Contains(swgroup.ParentDatabase) Then touched.Add(swgroup.ParentDatabase)
+        Return swgroup
+    End Function
+
+    ''' <summary>
+    ''' Saves the SolidWorks databases touched and reloads both trees.
+    ''' </summary>
+    Private Sub SaveAndReload(ByVal touched As List(Of c3D_MaterialsDatabase))
+        For Each swdbase As c3D_MaterialsDatabase In touched
+            swdbase.SaveToDesktop(Me.userAddin)
+        Next
+        LoadMaterials()
     End Sub
 
     ''' <summary>
