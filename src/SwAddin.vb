@@ -181,7 +181,7 @@ Public Class SwAddin
     End Sub
 
     Public Sub SetStatusBarText(ByVal text As String)
-        SwApp.Frame().SetStatusBarText(text)
+        SwApp.Frame().SetStatusBarText(If(text = "CLEAR", "", text))
     End Sub
 
     ''' <summary>Asks whether the telveTro value should replace the SolidWorks one.</summary>
