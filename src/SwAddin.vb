@@ -184,6 +184,15 @@ Public Class SwAddin
         SwApp.Frame().SetStatusBarText(If(text = "CLEAR", "", text))
     End Sub
 
+    ''' <summary>Opens a link in the default browser; Mono's shell opens no addresses, so there xdg-open does.</summary>
+    Public Sub OpenLink(ByVal url As String)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            System.Diagnostics.Process.Start("xdg-open", url)
+        Else
+            System.Diagnostics.Process.Start(url)
+        End If
+    End Sub
+
     ''' <summary>Asks whether the telveTro value should replace the SolidWorks one.</summary>
     Public Function QueryMaterialDifference(ByVal dbasename As String, ByVal groupname As String, ByVal materialname As String,
                                             ByVal field As String, ByVal swvalue As String, ByVal c3dvalue As String) As MsgBoxResult

@@ -33,7 +33,7 @@ Public Class frmPublishSuccess
         ' linkurl stays Nothing until LoadLink gets a non-empty link, so no browser opens before
         ' then.
         If linkurl <> "" Then
-            System.Diagnostics.Process.Start(linkurl)
+            userAddin.OpenLink(linkurl)
         End If
 
     End Sub

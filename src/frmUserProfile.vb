@@ -76,7 +76,7 @@ Public Class frmUserProfile
     End Sub
 
     Private Sub LinkLabel1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
-        System.Diagnostics.Process.Start("https://www.telvetro.example/login.php#signup")
+        userAddin.OpenLink("https://www.telvetro.example/login.php#signup")
     End Sub
 
     Private Sub cmdLogout_Click(sender As Object, e As EventArgs) Handles cmdLogout.Click
