@@ -5,10 +5,11 @@ Imports System.Diagnostics
 
 Friend Class SolidWorksMacro
 
+    ' The host that runs the macro assigns the application before it calls main.
+    Public swApp As SldWorks.SldWorks
 
     Public Sub main()
 
-        Dim swApp As SldWorks.SldWorks
         Dim swModel As SldWorks.ModelDoc2
         Dim swSelMgr As SldWorks.SelectionMgr
         Dim swPart As SldWorks.PartDoc
@@ -36,7 +37,7 @@ Friend Class SolidWorksMacro
         retbool = swSensor.UpdateSensor
         ' Only a dimension sensor gets read and changed. Any other sensor stops after the update
         ' above.
-        If TypeOf swSensor Is SldWorks.DimensionSensorData Then
+        If TypeOf swSensor.GetSensorFeatureData Is SldWorks.DimensionSensorData Then
             swSenDispDimFD = swSensor.GetSensorFeatureData
             Value = swSenDispDimFD.SensorValue
             ' SensorValue is in meters and 39.37 converts to inches, so 0.0254 prints as about 1.

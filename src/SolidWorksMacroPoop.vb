@@ -5,10 +5,11 @@ Imports System.Diagnostics
 
 Friend Class SolidWorksMacroPoop
 
+    ' The host that runs the macro assigns the application before it calls main.
+    Public swApp As SldWorks.SldWorks
 
     Public Sub main()
 
-        Dim swApp As SldWorks.SldWorks
         Dim swModel As SldWorks.ModelDoc2
         Dim swSelMgr As SldWorks.SelectionMgr
         Dim swPart As SldWorks.PartDoc
@@ -34,7 +35,7 @@ Friend Class SolidWorksMacroPoop
         ' Update the sensor
         retbool = swSensor.UpdateSensor
         ' Only a dimension sensor is read and changed. Other sensor types end after the update.
-        If TypeOf swSensor Is SldWorks.DimensionSensorData Then
+        If TypeOf swSensor.GetSensorFeatureData Is SldWorks.DimensionSensorData Then
             swSenDispDimFD = swSensor.GetSensorFeatureData
             Value = swSenDispDimFD.SensorValue
             ' SensorValue comes back in meters. Multiplying by 39.37 gives inches, so 0.0254

@@ -100,15 +100,16 @@ Partial Public Class c3D_DesignVariable
     End Property
 
     ''' <summary>
-    ''' A step size of 0 means a single step. Rounding absorbs a range that is not a whole multiple
-    ''' of the step size, so (20 − 10) / 3 + 1 = 4.33 gives 4.
+    ''' A step size of 0 means a single step. A last step that would pass the maximum is dropped, so
+    ''' (20 − 10) / 3 + 1 = 4.33 gives 4 and (20 − 10) / 4 + 1 = 3.5 gives 3; the quotient is
+    ''' rounded to 6 places first, so a step of 0.1 still reaches the maximum.
     ''' </summary>
     Public ReadOnly Property QtySteps() As String
         Get
             If tvalstepsize = 0 Then
                 Return 1
             Else
-                Return Math.Round(((tvalmax - tvalmin) / tvalstepsize) + 1, 0)
+                Return Math.Floor(Math.Round((tvalmax - tvalmin) / tvalstepsize, 6)) + 1
             End If
 
         End Get

@@ -236,8 +236,9 @@ Public Class c3D_Material
         Dim matstring As String
         matstring = "material"
         'save string mat
-        matstring += " name=""" & Name & """"
-        matstring += " description=""" & description & """"
+        ' Name and description are escaped, so quotes, ampersands and angle brackets stay text.
+        matstring += " name=""" & System.Security.SecurityElement.Escape(Name) & """"
+        matstring += " description=""" & System.Security.SecurityElement.Escape(description) & """"
         ' propertysource and appdata are always written as empty strings, whatever the fields
         ' hold.
         matstring += " propertysource=""" & "" & """"

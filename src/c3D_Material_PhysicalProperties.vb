@@ -67,6 +67,10 @@ Public Class c3D_Material_PhysicalProperties
             objwriter.Write("        <SIGYLD displayname=" & Chr(34) & "Yield strength" & Chr(34) & " value=" & Chr(34) & SIGYLD.value & Chr(34) & " />" & vbNewLine)
         End If
 
+        If RK IsNot Nothing Then
+            objwriter.Write("        <RK displayname=" & Chr(34) & "Hardening factor" & Chr(34) & " value=" & Chr(34) & RK.value & Chr(34) & " />" & vbNewLine)
+        End If
+
         objwriter.Write("      </physicalproperties>" & vbNewLine)
     End Sub
 

@@ -52,7 +52,7 @@ Public Class c3D_Material_Shader_PWShader2
         ' The element is written only when both Name and Path are set. If either is Nothing, the
         ' shaders block has no pwshader2 entry.
         If Not Name Is Nothing And Not Path Is Nothing Then
-            objwriter.Write("        <pwshader2 name = " & Chr(34) & Name & Chr(34) & " path=" & Chr(34) & Path & Chr(34) & " />" & vbNewLine)
+            objwriter.Write("        <pwshader2 name = " & Chr(34) & System.Security.SecurityElement.Escape(Name) & Chr(34) & " path=" & Chr(34) & System.Security.SecurityElement.Escape(Path) & Chr(34) & " />" & vbNewLine)
         End If
     End Sub
 
@@ -191,7 +191,7 @@ Public Class c3D_Material_Shader_CGShader2
                 Dim result As MsgBoxResult = swaddin.QueryMaterialDifference(ParentMaterial.ParentCategory.ParentDatabase.Name,
                                                                          ParentMaterial.ParentCategory.GroupName,
                                                                          ParentMaterial.Name,
-                                                                         "",
+                                                                         "CG Shader Name",
                                                                          Name,
                                                                          shader_name)
                 If result = MsgBoxResult.Yes Then
@@ -211,7 +211,7 @@ Public Class c3D_Material_Shader_CGShader2
                 Dim result As MsgBoxResult = swaddin.QueryMaterialDifference(ParentMaterial.ParentCategory.ParentDatabase.Name,
                                                                          ParentMaterial.ParentCategory.GroupName,
                                                                          ParentMaterial.Name,
-                                                                         "",
+                                                                         "CG Shader - Ignores Color",
                                                                          IgnoresColor,
                                                                          shader_ignorescolor)
                 If result = MsgBoxResult.Yes Then

@@ -19,7 +19,7 @@ Public Class c3D_Material_XHatch
     'Saving
     Public Sub SaveToDesktop(ByRef objwriter As System.IO.StreamWriter)
         ' Always written. A field left Nothing becomes an empty attribute.
-        objwriter.Write("      <xhatch name=" & Chr(34) & Name & Chr(34) & " angle=" & Chr(34) & Angle & Chr(34) & " scale=" & Chr(34) & Scale & Chr(34) & " />" & vbNewLine)
+        objwriter.Write("      <xhatch name=" & Chr(34) & System.Security.SecurityElement.Escape(Name) & Chr(34) & " angle=" & Chr(34) & Angle & Chr(34) & " scale=" & Chr(34) & Scale & Chr(34) & " />" & vbNewLine)
     End Sub
 
     'Syncing

@@ -59,7 +59,7 @@ Public Class c3D_MaterialsDatabase
         Try
             Dim msg = "https://api.telvetro.com/SolidWorks/4_2/material/build_materials_database.php?"
             msg = msg + "userid=" + wwconn.UserID
-            msg = msg + "&name=" + Me.Name
+            msg = msg + "&name=" + System.Web.HttpUtility.UrlEncode(Me.Name)
             Dim message As String = wwconn.DownloadURL(msg)
             Dim identifier As String
             identifier = Split(Split(message,

@@ -63,9 +63,8 @@ Public Class c3D_MaterialsDatabaseCollection
 
         For Each materialdatabase In Me.MaterialsDatabases
 
-            ' The stored Name is compared with the lower-cased argument, so a match needs Name
-            ' itself to be in lower case.
-            If materialdatabase.Name = LCase(dbasename) Then
+            ' Both names are lower-cased, so the case of either does not matter.
+            If LCase(materialdatabase.Name) = LCase(dbasename) Then
                 ReturnByName = materialdatabase.ReturnByName(materialname)
                 ' The search continues through later databases of the same name until one holds
                 ' the material.
@@ -121,6 +120,8 @@ Public Class c3D_MaterialsDatabaseCollection
         swaddin.SetStatusBarText("")
     End Sub
     Private Function ProcessXMLMaterialNode(ByRef matnode As XmlNode, ByRef useraddin As SwAddin, ByRef dbname As String, ByRef groupname As String) As c3D_Material
+        ' A child that is no material, such as a comment, gives Nothing.
+        If matnode.Name <> "material" Then Return Nothing
         ProcessXMLMaterialNode = New c3D_Material
         ' Each attribute is read in its own Try. A missing attribute makes GetNamedItem return
         ' Nothing, so .Value throws and only that field keeps its default.
@@ -307,6 +308,20 @@ Public Class c3D_MaterialsDatabaseCollection
                         hasError = True
                     End Try
                     If Not hasError Then ProcessXMLMaterialPhysicalProperties.ALPX = alpx
+                Case "RK"
+                    Dim hasError As Boolean = False
+                    Dim rk As New c3D_Material_PhysicalProperty
+                    Try
+                        rk.displayname = physprop.Attributes.GetNamedItem("displayname").Value
+                    Catch
+                        hasError = True
+                    End Try
+                    Try
+                        rk.value = physprop.Attributes.GetNamedItem("value").Value
+                    Catch
+                        hasError = True
+                    End Try
+                    If Not hasError Then ProcessXMLMaterialPhysicalProperties.RK = rk
             End Select
         Next
     End Function

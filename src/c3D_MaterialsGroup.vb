@@ -70,7 +70,7 @@ Public Class c3D_MaterialsGroup
             Dim msg = "https://api.telvetro.com/SolidWorks/4_2/material/build_materials_category.php?"
             msg = msg + "userid=" + wwconn.UserID
             msg = msg + "&parentcatid=" + Me.ParentDatabase.c3d_id
-            msg = msg + "&name=" + Me.GroupName
+            msg = msg + "&name=" + System.Web.HttpUtility.UrlEncode(Me.GroupName)
             Dim message As String = wwconn.DownloadURL(msg)
             Dim identifier As String
             identifier = Split(Split(message,
@@ -90,7 +90,7 @@ Public Class c3D_MaterialsGroup
     Public Sub SaveToDesktop(ByRef objWriter As System.IO.StreamWriter, ByRef useraddin As SwAddin)
         useraddin.SetStatusBarText("telveTro | Saving to desktop: " +
             Me.ParentDatabase.Name + " \ " + Me.GroupName)
-        objWriter.Write("  <classification name=""" + GroupName + """>" + vbNewLine)
+        objWriter.Write("  <classification name=""" + System.Security.SecurityElement.Escape(GroupName) + """>" + vbNewLine)
         If Not (Materials Is Nothing) Then
             For Each material In Materials
                 material.SaveToDesktop(objWriter, useraddin)

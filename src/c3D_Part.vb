@@ -113,6 +113,7 @@ Public Class c3D_Part
         Dim i As Integer
         Dim eqconcat As String
 
+        tnewprop = True ' every load builds its array anew
         For i = 0 To tswEqMgr.GetCount - 1
             eqconcat = tswEqMgr.Equation(i)
             ' Every equation needs an "=". Only the text between the first and second "=" is
@@ -173,7 +174,7 @@ Public Class c3D_Part
                 ' The sensor is updated before its value is read, so the stored value is current.
                 ' The returned flag is not used.
                 oOptions = oSensor.UpdateSensor
-                If TypeOf (oSensor) Is SldWorks.DimensionSensorData Then
+                If TypeOf (oSensor.GetSensorFeatureData) Is SldWorks.DimensionSensorData Then
                     Dim sensorValue As Double
                     With CType(oSensor.GetSensorFeatureData, SldWorks.DimensionSensorData)
                         sensorValue = .SensorValue
@@ -317,9 +318,8 @@ Public Class c3D_Part
     ReadOnly Property QtyDesignVariables(Optional ByVal toplevelonly As Boolean = True) As Integer
         Get
             Dim tasycount As Integer = 0
-            ' Returns the highest index, not the count. Three variables give 2, and both zero and
-            ' one variable give 0.
-            If Not tdesignvars Is Nothing Then tasycount = UBound(tdesignvars)
+            ' The count of variables: three variables give 3, none gives 0.
+            If Not tdesignvars Is Nothing Then tasycount = UBound(tdesignvars) + 1
             Return tasycount
         End Get
     End Property

@@ -199,7 +199,7 @@ Public Class c3D_Project
 
     ReadOnly Property FullFilename() As String
         Get
-            Return tfilename
+            Return tfullfilename
         End Get
     End Property
 
@@ -233,6 +233,7 @@ Public Class c3D_Project
                     tdesc = trootassy.Description
                 End If
                 tfilename = trootassy.FileName
+                tfullfilename = tfilename
                 tfilepath = trootassy.Filepath
 
             Case swDocumentTypes_e.swDocPART
@@ -242,6 +243,7 @@ Public Class c3D_Project
                 tname = trootpart.Name  'overwrite the project level with the toplevel entry
                 tdesc = trootpart.Description
                 tfilename = trootpart.FileName
+                tfullfilename = tfilename
                 tfilepath = trootpart.Filepath
 
         End Select

@@ -40,6 +40,7 @@ Public Class c3D_Assembly
         Dim i As Integer
         Dim tdesvars() As c3D_DesignVariable = Nothing
 
+        tnewprop = True ' every load builds its array anew
         For i = 0 To (tswEqMgr.GetCount - 1)
             ' Only equations whose text after the first "=" is numeric become design variables. An
             ' equation like "Width" = 50 qualifies, while one whose right side is an expression
@@ -318,6 +319,20 @@ Done:
                     tdesvars = tdesignvars
                 End If
             Else
+                ' This level's variables, then those of its sub-assemblies and parts.
+                Dim alldesvars As New List(Of c3D_DesignVariable)
+                If tdesignvars IsNot Nothing Then alldesvars.AddRange(tdesignvars)
+                If tsubassemblies IsNot Nothing Then
+                    For Each sa As c3D_Assembly In tsubassemblies
+                        If sa.DesignVariables(False) IsNot Nothing Then alldesvars.AddRange(sa.DesignVariables(False))
+                    Next
+                End If
+                If tparts IsNot Nothing Then
+                    For Each p As c3D_Part In tparts
+                        If p.DesignVariables IsNot Nothing Then alldesvars.AddRange(p.DesignVariables)
+                    Next
+                End If
+                If alldesvars.Count > 0 Then Return alldesvars.ToArray()
             End If
 
             If tdesignvars IsNot Nothing Then
@@ -343,7 +358,7 @@ Done:
             If tdesignvars Is Nothing Then
                 tqty = 0
             Else
-                tqty = UBound(tdesignvars)
+                tqty = UBound(tdesignvars) + 1
             End If
 
             '/ If not topleveonly
@@ -459,7 +474,7 @@ Done:
             If ParentAssembly.webWORKS_modelid Is Nothing Then
                 ParentAssembly.BuildwebWORKSAssembly(wwconn)
             End If
-            Dim url As String = "https://api.telvetro.com/SolidWorks/4_2/model/build_new_submodel.php?parentmodelid=" & ParentAssembly.webWORKS_modelid & "&name=" & Name
+            Dim url As String = "https://api.telvetro.com/SolidWorks/4_2/model/build_new_submodel.php?parentmodelid=" & ParentAssembly.webWORKS_modelid & "&name=" & System.Web.HttpUtility.UrlEncode(Name)
             Dim rv As String = wwconn.DownloadURL(url)
             ' The new model id is the text between the first "<div id='newmodelid'>" and the next
             ' "</div>" in the reply. If the marker is missing, indexing the split result throws.

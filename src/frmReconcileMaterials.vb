@@ -5,6 +5,8 @@ Public Class frmReconcileMaterials
     Dim userAddin As SwAddin
     Dim swmats As c3D_MaterialsDatabaseCollection
     Dim c3dmats As c3D_MaterialsDatabaseCollection
+    ' True while MirrorSelect moves the other tree, so that tree's handlers do not mirror back.
+    Dim mirroring As Boolean = False
 
     Public Sub New(ByRef useraddin As SwAddin, ByRef swmats As c3D_MaterialsDatabaseCollection)
 
@@ -594,6 +596,7 @@ Public Class frmReconcileMaterials
     End Sub
 
     Private Sub MirrorSelect(ByRef sourcenode As TreeNode, ByRef source As String, ByRef action As String)
+        If mirroring Then Exit Sub
 
         Dim path As String = sourcenode.FullPath
         ' FullPath joins node texts with the tree's default separator "\". A name that contains a
@@ -697,13 +700,13 @@ Public Class frmReconcileMaterials
             End If
         End If
 
+        mirroring = True
         Select Case action
             Case "select"
                 'try select the deepest matching node (material, then group, then dbase)
                 If IsNothing(target_matnode) = False Then
                     ' Selecting, expanding or collapsing the target raises that tree's own After
-                    ' handlers. While mirroring is on, those handlers mirror the change back to
-                    ' this tree.
+                    ' handlers; mirroring keeps them from mirroring the change back to this tree.
                     target_tree.SelectedNode = target_matnode
                 ElseIf IsNothing(target_grpnode) = False Then
                     target_tree.SelectedNode = target_grpnode
@@ -731,6 +734,7 @@ Public Class frmReconcileMaterials
             Case Else
                 'probably shouldn't do anything by actually, can't think of other cases other than select, expand, and collapse... 
         End Select
+        mirroring = False
 
     End Sub
 

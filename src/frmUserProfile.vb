@@ -90,8 +90,8 @@ Public Class frmUserProfile
         Dim result As Boolean = userAddin.wwconn.Login(txtEmail.Text, txtPassword.Text)
         If result Then
             userAddin.configfile.UpdateCredentials(txtEmail.Text, txtPassword.Text)
+            Me.Show_Account()
         End If
-        Me.Show_Account()
     End Sub
 
     Private Sub lblStatus_Click(sender As Object, e As EventArgs) Handles lblStatus.Click

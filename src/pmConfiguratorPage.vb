@@ -42,7 +42,7 @@ Public Class pmConfiguratorPage
 #Region "Group2 Property Manager Controls"
 
     Public group2 As PropertyManagerPageGroup
-    Private group2ID As Integer = 4
+    Private group2ID As Integer = 5
 
     'Property Names
     Public lblPropName() As PropertyManagerPageLabel
@@ -110,8 +110,8 @@ Public Class pmConfiguratorPage
         ' The page passes itself so the handler can reach the row controls and tdesignvars.
         handler.Init(iSwApp, userAddin, Me)
 
-        Dim options As Integer = swPropertyManagerOptions_e.swPropertyManagerOptions_OkayButton Or
-                                 swPropertyManagerOptions_e.swPropertyManagerOptions_CancelButton
+        Dim options As Integer = swPropertyManagerPageOptions_e.swPropertyManagerOptions_OkayButton Or
+                                 swPropertyManagerPageOptions_e.swPropertyManagerOptions_CancelButton
         Dim errors As Integer
         ppage = iSwApp.CreatePropertyManagerPage("Publish to telveTro", options, handler, errors)
     End Sub
@@ -182,13 +182,18 @@ Public Class pmConfiguratorPage
                 End If
 
                 ' Each kind of control gets its own block of 100 IDs. For example, row 3 gets 203,
-                ' 303, 403, 503, 603 and 703. More than 100 rows would make the blocks overlap.
+                ' 303, 403, 503, 603, 703, 803, 903, 1003 and 1103. More than 100 rows would make the
+                ' blocks overlap.
                 lblPropNameID(i) = 200 + i
                 lblPropCurValID(i) = 300 + i
                 txtPropMinID(i) = 400 + i
                 txtPropMaxID(i) = 500 + i
                 txtPropStepID(i) = 600 + i
                 lblQtyDesignsID(i) = 700 + i
+                lblCurvalLabelID(i) = 800 + i
+                lblMinvalLabelID(i) = 900 + i
+                lblMaxvalLabelID(i) = 1000 + i
+                lblStepSizeLabelID(i) = 1100 + i
                 tdesignvars(i) = designvar
 
                 swControlType_e = swPropertyManagerPageControlType_e.swControlType_Label

@@ -40,8 +40,8 @@ Public Class pmReconcileMaterialsPage
         handler = New phReconcileMaterials
         handler.Init(iSwApp, userAddin)
 
-        Dim options As Integer = swPropertyManagerOptions_e.swPropertyManagerOptions_OkayButton Or
-                                 swPropertyManagerOptions_e.swPropertyManagerOptions_CancelButton
+        Dim options As Integer = swPropertyManagerPageOptions_e.swPropertyManagerOptions_OkayButton Or
+                                 swPropertyManagerPageOptions_e.swPropertyManagerOptions_CancelButton
         Dim errors As Integer
         ppage = iSwApp.CreatePropertyManagerPage("Reconcile Materials", options, handler, errors)
     End Sub

@@ -38,6 +38,7 @@ Public Class pmProjectInfoPage
     ' bom group
     Private lblTotalAssys As SldWorks.PropertyManagerPageLabel
     Private lblTotalParts As SldWorks.PropertyManagerPageLabel
+    Private lblAvgParts As SldWorks.PropertyManagerPageLabel
     Private lblTotalDesignVars As SldWorks.PropertyManagerPageLabel
     Private lblTotalMaterials As SldWorks.PropertyManagerPageLabel
     Private lblnumberedparts As SldWorks.PropertyManagerPageLabel
@@ -94,7 +95,7 @@ Public Class pmProjectInfoPage
         p1style = SwConst.swControlType_e.swControlType_Label
         p1col = 1
         p1span = 3
-        Me.lblTotalParts = Me.group2.AddControl(102, p1style, "Avg Parts / Assembly: " & userAddin.wwproject.AvgPartsPerAssembly(), p1col, p1span, "")
+        Me.lblAvgParts = Me.group2.AddControl(104, p1style, "Avg Parts / Assembly: " & userAddin.wwproject.AvgPartsPerAssembly(), p1col, p1span, "")
 
 
         p1style = SwConst.swControlType_e.swControlType_Label
@@ -110,7 +111,7 @@ Public Class pmProjectInfoPage
         p1style = SwConst.swControlType_e.swControlType_Label
         p1col = 1
         p1span = 3
-        Me.lblmeasurementcols = Me.group3.AddControl(301, p1style, "Measurement Cols: -", p1col, p1span, "")
+        Me.lblmeasurementcols = Me.group3.AddControl(302, p1style, "Measurement Cols: -", p1col, p1span, "")
 
         ' finally, show ppage
         ppage.Show()

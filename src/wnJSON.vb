@@ -43,8 +43,12 @@ Public Class wnJSON_Object
                 Case ","c
                     Continue For
             End Select
-            ' One attribute instance is created once and reused for every later position.
-            If attribute Is Nothing Then attribute = New wnJSON_Attribute
+            ' One attribute instance is created once, kept in Attributes, and reused for every
+            ' later position.
+            If attribute Is Nothing Then
+                attribute = New wnJSON_Attribute
+                Attributes = {attribute}
+            End If
             attribute.LoadFromJSON(Mid(jsonstring, i + 1))
         Next
     End Sub

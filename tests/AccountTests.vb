@@ -71,6 +71,9 @@ Public Class AccountTests
             Assert.True(Harness.Find(Of Panel)(form, "panLogin").Visible)
 
             Harness.Find(Of TextBox)(form, "txtEmail").Text = "ada@example.com"
+            Harness.Find(Of TextBox)(form, "txtPassword").Text = "wrong"
+            Harness.Find(Of Button)(form, "cmdLogin").PerformClick()
+            Assert.False(Harness.Find(Of Panel)(form, "panAccount").Visible)
             Harness.Find(Of TextBox)(form, "txtPassword").Text = "lovelace"
             Harness.Find(Of Button)(form, "cmdLogin").PerformClick()
             Assert.True(world.Addin.wwconn.LoggedIn)

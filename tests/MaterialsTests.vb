@@ -47,11 +47,13 @@ Public Class MaterialsTests
             Press(form, "cmdDeleteSW")
             Assert.Null(Node(sw, "custom materials", "Plastics", "ABS"))
             Assert.DoesNotContain("""ABS""", IO.File.ReadAllText(library))
+            Assert.NotNull(Node(sw, "custom materials", "Blends & Fills", "PC & ABS"))
             Assert.NotEqual(Color.DarkBlue, Node(c3d, "custom materials", "Plastics", "ABS").ForeColor)
 
             Check(c3d, "custom materials", "Plastics", "ABS")
             Press(form, "cmdDownload")
             Assert.Contains("<material name=""ABS"" description=""acrylonitrile butadiene styrene""", IO.File.ReadAllText(library))
+            Assert.Contains("<RK displayname=""Hardening factor"" value=""0.85"" />", IO.File.ReadAllText(library))
             Assert.Equal(Color.DarkBlue, Node(sw, "custom materials", "Plastics", "ABS").ForeColor)
             Assert.NotNull(Node(sw, "custom materials", "Plastics", "Nylon 6/10"))
 

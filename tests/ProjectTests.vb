@@ -11,6 +11,11 @@ Public Class ProjectTests
             Assert.Contains("Total Parts: 5", captions)
             Assert.Contains("Avg Parts / Assembly: 2", captions)
             Assert.Contains("Total Configurable Variables: 2", captions)
+            Assert.Equal(page.Ids().Distinct(), page.Ids())
+            Dim frame As c3D_Assembly = world.Addin.wwproject.RootAssembly
+            Assert.Equal(10, world.Addin.wwproject.QtyVariables(False))
+            Assert.Equal(10, frame.QtyDesignVariables(False))
+            Assert.Equal(2, frame.LoadDesignVariablesFromModelDoc().Length)
 
             CType(page.Control(4), SldWorks.PropertyManagerPageTextbox).Text = "Garden frame"
             CType(page.Control(6), SldWorks.PropertyManagerPageTextbox).Text = "frame for a raised bed"
@@ -35,6 +40,14 @@ Public Class ProjectTests
             Assert.Contains("Bracket.SLDPRT", captions)
             Assert.Contains("Total Parts: 1", captions)
             Assert.Contains("Total Configurable Variables: 2", captions)
+            Dim part As c3D_Part = world.Addin.wwproject.RootPart
+            Assert.Equal(2, part.LoadDesignVariablesFromModelDoc().Length)
+            Assert.Equal("0.12", part.PartProperties.Single().Value)
+
+            IO.File.Move(world.Folder & "/materials/custom materials.sldmat", world.Folder & "/materials/Custom Materials.sldmat")
+            Dim databases As New c3D_MaterialsDatabaseCollection
+            databases.LoadFromSW(world.Addin)
+            Assert.Equal("ABS", databases.ReturnByName("ABS", "Custom Materials").Name)
         End Using
     End Sub
 
@@ -54,6 +67,9 @@ Public Class ProjectTests
             width.ValueMax = "20"
             width.StepSize = "2.5"
             Assert.Equal("5", width.QtySteps)
+            width.StepSize = "4"
+            Assert.Equal("3", width.QtySteps)
+            width.StepSize = "2.5"
             width.SetPropertyToMin()
             Dim seen As New List(Of String) From {equations.Equation(0)}
             Do Until width.EndOfList

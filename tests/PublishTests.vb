@@ -36,6 +36,7 @@ Public Class PublishTests
             Dim page As SldWorks.PropertyManagerPage2 = world.Sw.ActivePage
             Assert.Equal({"Width ", "Current Value", "40", "Minimum Value", "0", "Maximum Value", "0", "Step Size", "0", "1"},
                          page.Captions().Skip(4).Take(10))
+            Assert.Equal(page.Ids().Distinct(), page.Ids())
             For Each box As Integer() In {({400, 30}), ({500, 50}), ({600, 10}), ({401, 10}), ({501, 20}), ({601, 10})}
                 CType(page.Control(box(0)), SldWorks.PropertyManagerPageTextbox).Text = box(1)
             Next

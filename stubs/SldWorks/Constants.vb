@@ -13,12 +13,6 @@ Namespace SwConst
         swPropertyManagerOptions_CancelButton = 2
     End Enum
 
-    ' The same options under the second name some pages use.
-    Public Enum swPropertyManagerOptions_e
-        swPropertyManagerOptions_OkayButton = 1
-        swPropertyManagerOptions_CancelButton = 2
-    End Enum
-
     Public Enum swAddGroupBoxOptions_e
         swGroupBoxOptions_Visible = 1
         swGroupBoxOptions_Expanded = 2

@@ -34,7 +34,7 @@ Namespace SldWorks
                     Case "equation"
                         doc.Equations.Items.Add(node.InnerText)
                     Case "sensor"
-                        doc.Features.Add(New Feature(doc, node.GetAttribute("name"), "Sensor", New DimensionSensorData(Number(node, "value"))))
+                        doc.Features.Add(New Feature(doc, node.GetAttribute("name"), "Sensor", New Sensor(New DimensionSensorData(Number(node, "value")))))
                     Case "cutlist"
                         doc.Features.Add(New Feature(doc, node.GetAttribute("name"), "CutListFolder", Nothing))
                     Case "material"
@@ -245,19 +245,25 @@ Namespace SldWorks
         End Function
     End Class
 
+    ''' <summary>A sensor feature; what it measures is its feature data.</summary>
     Public Class Sensor
+        Private ReadOnly data As Object
+
+        Friend Sub New(ByVal featureData As Object)
+            data = featureData
+        End Sub
+
         Public Function UpdateSensor() As Boolean
             Return True
         End Function
 
         Public Function GetSensorFeatureData() As Object
-            Return Me
+            Return data
         End Function
     End Class
 
-    ''' <summary>A sensor that reads one dimension; its value is in metres.</summary>
+    ''' <summary>The feature data of a sensor that reads one dimension; its value is in metres.</summary>
     Public Class DimensionSensorData
-        Inherits Sensor
         Private ReadOnly measured As Dimension
 
         Friend Sub New(ByVal value As Double)

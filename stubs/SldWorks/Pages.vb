@@ -21,7 +21,7 @@ Namespace SldWorks
         End Sub
 
         Public Function AddGroupBox(ByVal Id As Integer, ByVal Caption As String, ByVal Options As Integer) As PropertyManagerPageGroup
-            Dim group As New PropertyManagerPageGroup(Caption)
+            Dim group As New PropertyManagerPageGroup(Id, Caption)
             groups.Add(group)
             Return group
         End Function
@@ -34,6 +34,11 @@ Namespace SldWorks
                 found.AddRange(group.Controls.Select(Function(c) If(TypeOf c Is PropertyManagerPageTextbox, CType(c, PropertyManagerPageTextbox).Text, c.Caption)))
             Next
             Return found.ToArray()
+        End Function
+
+        ''' <summary>Every group's id, then its controls' ids, in page order.</summary>
+        Public Function Ids() As Integer()
+            Return groups.SelectMany(Function(g) {g.Id}.Concat(g.Controls.Select(Function(c) c.Id))).ToArray()
         End Function
 
         ''' <summary>The first control with that id.</summary>
@@ -98,10 +103,12 @@ Namespace SldWorks
     End Class
 
     Public Class PropertyManagerPageGroup
+        Friend ReadOnly Id As Integer
         Friend ReadOnly Caption As String
         Friend ReadOnly Controls As New List(Of PropertyManagerPageControl)
 
-        Friend Sub New(ByVal groupCaption As String)
+        Friend Sub New(ByVal groupId As Integer, ByVal groupCaption As String)
+            Id = groupId
             Caption = groupCaption
         End Sub
 
