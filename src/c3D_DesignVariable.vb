@@ -65,9 +65,12 @@ Partial Public Class c3D_DesignVariable
         End If
     End Sub
 
+    ''' <summary>
+    ''' True from the last step on; a maximum below the minimum gives no steps past the first.
+    ''' </summary>
     Public ReadOnly Property EndOfList As Boolean
         Get
-            If tcurstepnum = QtySteps Then
+            If tcurstepnum >= QtySteps Then
                 Return True
             Else
                 Return False

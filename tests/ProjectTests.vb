@@ -69,6 +69,10 @@ Public Class ProjectTests
             Assert.Equal("5", width.QtySteps)
             width.StepSize = "4"
             Assert.Equal("3", width.QtySteps)
+            width.ValueMax = "5"
+            width.SetPropertyToMin()
+            Assert.True(width.EndOfList)
+            width.ValueMax = "20"
             width.StepSize = "2.5"
             width.SetPropertyToMin()
             Dim seen As New List(Of String) From {equations.Equation(0)}
