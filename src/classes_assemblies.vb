@@ -324,7 +324,8 @@ Done:
                 If tdesignvars IsNot Nothing Then alldesvars.AddRange(tdesignvars)
                 If tsubassemblies IsNot Nothing Then
                     For Each sa As c3D_Assembly In tsubassemblies
-                        If sa.DesignVariables(False) IsNot Nothing Then alldesvars.AddRange(sa.DesignVariables(False))
+                        Dim subdesvars() As c3D_DesignVariable = sa.DesignVariables(False)
+                        If subdesvars IsNot Nothing Then alldesvars.AddRange(subdesvars)
                     Next
                 End If
                 If tparts IsNot Nothing Then
