@@ -219,33 +219,32 @@ Partial Public Class c3D_DesignVariable
     Public Sub BuildProjectInfoModelTree(ByRef group As SldWorks.PropertyManagerPageGroup)
         Dim controlType As Integer
         Dim alignment As Integer
-        Dim control As SldWorks.PropertyManagerPageControl
-        Dim swpmeditbox As SldWorks.PropertyManagerPageLabel
+        Dim swpmlabel As SldWorks.PropertyManagerPageLabel
 
         '======================================================================================================
-        'Create Custom Text Box to define the 3DP Part Name.
-        controlType = 1
-        alignment = 1
-        Dim controlID As Integer
-        controlID = 3
-        swpmeditbox = group.AddControl(103, controlType, tname, alignment, controlID, "Gets or sets the 3DPart's Name")
+        'Create a label with the 3DP Part Name.
+        controlType = swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        Dim options As Integer
+        options = swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled
+        swpmlabel = group.AddControl(103, controlType, tname, alignment, options, "Gets or sets the 3DPart's Name")
 
         '======================================================================================================
-        'Create Custom Text Box to define the 3DP Part MPN.
-        controlID = 3
-        controlType = 1
-        alignment = 1
-        swpmeditbox = group.AddControl(103, controlType, tdesc, alignment, controlID, "Gets or sets the 3DPart's MPN.")
+        'Create a label with the 3DP Part MPN.
+        options = swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled
+        controlType = swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        swpmlabel = group.AddControl(103, controlType, tdesc, alignment, options, "Gets or sets the 3DPart's MPN.")
 
-        controlType = 1
-        alignment = 1
-        controlID = 3
-        swpmeditbox = group.AddControl(103, controlType, tname, alignment, controlID, "Variable Name:")
+        controlType = swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled
+        swpmlabel = group.AddControl(103, controlType, tname, alignment, options, "Variable Name:")
 
-        controlType = 1
-        alignment = 1
-        controlID = 3
-        swpmeditbox = group.AddControl(103, controlType, tdesc, alignment, controlID, "Variable Description:")
+        controlType = swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled
+        swpmlabel = group.AddControl(103, controlType, tdesc, alignment, options, "Variable Description:")
 
 
     End Sub

@@ -199,22 +199,22 @@ Done:
         End Get
     End Property
     Public Sub BuildProjectInfoModelTree(ByRef group As SldWorks.PropertyManagerPageGroup)
-        Dim label_right As Integer
-        Dim label_center As Integer
-        Dim label_left As Integer
+        Dim options As Integer
+        Dim alignment As Integer
+        Dim controlType As Integer
 
         '/ Add name
         Dim tcontrol As SldWorks.PropertyManagerPageLabel
-        label_left = 1
-        label_center = 1
-        label_right = 3
-        tcontrol = group.AddControl(103, label_left, tname, label_center, label_right, "")
+        controlType = swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled
+        tcontrol = group.AddControl(103, controlType, tname, alignment, options, "")
 
         '/ Add Desc
-        label_left = 1
-        label_center = 1
-        label_right = 3
-        tcontrol = group.AddControl(103, label_left, tdesc, label_center, label_right, "")
+        controlType = swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled
+        tcontrol = group.AddControl(103, controlType, tdesc, alignment, options, "")
 
         '/ recursive add for subassemblies
         If tsubassemblies IsNot Nothing Then

@@ -50,24 +50,22 @@ Public Class pmAboutPage
     Public Sub AddControls()
         Dim options As Integer
 
-        Dim posit_ As Integer
+        Dim alignment As Integer
 
         options = (swAddGroupBoxOptions_e.swGroupBoxOptions_Visible Or swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded)
         group1 = ppage.AddGroupBox(group1ID, "Version", options)
-        ' pos_L carries the control type (1 label, 3 button), and posit_ the alignment (1 left
-        ' edge).
-        Dim pos_L As Integer = 1
-        posit_ = 1
+        Dim controlType As Integer = swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
         options = (swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled)
-        lblTitle = group1.AddControl(lblTitleID, pos_L, "telveTro for SolidWORKS v3.0.2", posit_, options, "")
-        pos_L = 1
-        posit_ = 1
+        lblTitle = group1.AddControl(lblTitleID, controlType, "telveTro for SolidWORKS v3.0.2", alignment, options, "")
+        controlType = swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
         options = (swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled)
-        lblVersion = group1.AddControl(lblVersionID, pos_L, "version 3.0.2", posit_, options, "")
-        pos_L = 3
-        posit_ = 1
+        lblVersion = group1.AddControl(lblVersionID, controlType, "version 3.0.2", alignment, options, "")
+        controlType = swPropertyManagerPageControlType_e.swControlType_Button
+        alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
         options = (swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled)
-        btnUpdates = group1.AddControl(btnUpdatesID, pos_L, "Check for Update", posit_, options, "")
+        btnUpdates = group1.AddControl(btnUpdatesID, controlType, "Check for Update", alignment, options, "")
     End Sub
 
 End Class

@@ -117,8 +117,6 @@ Public Class pmConfiguratorPage
     End Sub
 
     Public Sub AddControls()
-        Dim swControlType_e As Integer
-        Dim swAlign_e As Integer
         Dim opts As Integer
 
         Dim controlType As Integer
@@ -127,30 +125,20 @@ Public Class pmConfiguratorPage
 
         '''''''''''''''''''''''''''''''''''''''''''''Group 1'''''''''''''''''''''''''''''''''''''
 
-        swControlType_e = swPropertyManagerPageControlType_e.swControlType_Label
-        swAlign_e = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
-        opts = CInt(swAddGroupBoxOptions_e.swGroupBoxOptions_Visible) +
-               CInt(swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded)
+        opts = swAddGroupBoxOptions_e.swGroupBoxOptions_Visible Or swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded
 
         group1 = ppage.AddGroupBox(group1ID, "Project Info", opts)
 
-        controlType = CInt(swControlType_e)
-        align = CInt(swAlign_e)
-        options = CInt(swAddControlOptions_e.swControlOptions_Visible) + CInt(swAddControlOptions_e.swControlOptions_Enabled)
+        controlType = swPropertyManagerPageControlType_e.swControlType_Label
+        align = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled
         lblProjectName = group1.AddControl(lblProjectNameID, controlType, userAddin.wwproject.Name, align, options, "")
-
-        controlType = CInt(swControlType_e)
-        align = CInt(swAlign_e)
-        options = CInt(swAddControlOptions_e.swControlOptions_Visible) + CInt(swAddControlOptions_e.swControlOptions_Enabled)
 
         lblProjectDesc = group1.AddControl(lblProjectDescID, controlType, userAddin.wwproject.Description, align,
                                             options, "")
 
         ''''''''''''''''''''''''''Group 2'''''''''''''''''''''''''''''''''''''''''''
-        swControlType_e = swPropertyManagerPageControlType_e.swControlType_Label
-        swAlign_e = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
-        opts = CInt(swAddGroupBoxOptions_e.swGroupBoxOptions_Visible) +
-               CInt(swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded)
+        opts = swAddGroupBoxOptions_e.swGroupBoxOptions_Visible Or swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded
 
         group2 = ppage.AddGroupBox(group2ID, "Configuration Settings", opts)
 
@@ -196,38 +184,30 @@ Public Class pmConfiguratorPage
                 lblStepSizeLabelID(i) = 1100 + i
                 tdesignvars(i) = designvar
 
-                swControlType_e = swPropertyManagerPageControlType_e.swControlType_Label
-                swAlign_e = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
-                opts = CInt(swAddControlOptions_e.swControlOptions_Visible) +
-                       CInt(swAddControlOptions_e.swControlOptions_Enabled)
-
-                controlType = CInt(swControlType_e)
-                align = CInt(swAlign_e)
-                options = CInt(opts)
                 ' Controls show in the order they are added, so each row reads name, current
                 ' value, minimum, maximum, step, then quantity.
                 lblPropName(i) = group2.AddControl(lblPropNameID(i), controlType, designvar.Name, align, options, "")
 
-                lblCurvalLabel(i) = group2.AddControl(lblCurvalLabelID(i), 1, "Current Value", 1, 3, "")
-                lblPropCurVal(i) = group2.AddControl(lblPropCurValID(i), 1, designvar.CurValue, 1, 3, "")
-                lblMinvalLabel(i) = group2.AddControl(lblMinvalLabelID(i), 1, "Minimum Value", 1, 3, "")
+                lblCurvalLabel(i) = group2.AddControl(lblCurvalLabelID(i), controlType, "Current Value", align, options, "")
+                lblPropCurVal(i) = group2.AddControl(lblPropCurValID(i), controlType, designvar.CurValue, align, options, "")
+                lblMinvalLabel(i) = group2.AddControl(lblMinvalLabelID(i), controlType, "Minimum Value", align, options, "")
                 ' The text boxes open with the variable's values as they were when the page was
                 ' built. Edits on the page reach designvar through LoadConfigurableSettings.
-                txtPropMin(i) = group2.AddControl(txtPropMinID(i), 5, designvar.ValueMin, 1, 3, "")
-                lblMaxvalLabel(i) = group2.AddControl(lblMaxvalLabelID(i), 1, "Maximum Value", 1, 3, "")
-                txtPropMax(i) = group2.AddControl(txtPropMaxID(i), 5, designvar.ValueMax, 1, 3, "")
-                lblStepSizeLabel(i) = group2.AddControl(lblStepSizeLabelID(i), 1, "Step Size", 1, 3, "")
-                txtPropStep(i) = group2.AddControl(txtPropStepID(i), 5, designvar.StepSize, 1, 3, "")
-                lblQtyDesigns(i) = group2.AddControl(lblQtyDesignsID(i), 1, designvar.QtySteps, 1, 3, "")
+                txtPropMin(i) = group2.AddControl(txtPropMinID(i), swPropertyManagerPageControlType_e.swControlType_Textbox, designvar.ValueMin, align, options, "")
+                lblMaxvalLabel(i) = group2.AddControl(lblMaxvalLabelID(i), controlType, "Maximum Value", align, options, "")
+                txtPropMax(i) = group2.AddControl(txtPropMaxID(i), swPropertyManagerPageControlType_e.swControlType_Textbox, designvar.ValueMax, align, options, "")
+                lblStepSizeLabel(i) = group2.AddControl(lblStepSizeLabelID(i), controlType, "Step Size", align, options, "")
+                txtPropStep(i) = group2.AddControl(txtPropStepID(i), swPropertyManagerPageControlType_e.swControlType_Textbox, designvar.StepSize, align, options, "")
+                lblQtyDesigns(i) = group2.AddControl(lblQtyDesignsID(i), controlType, designvar.QtySteps, align, options, "")
                 ' i counts the rows added so far and is the index for the next row.
                 i += 1
             Next
             ' Publish is added once, after the loop, so it sits below the last variable's row.
-            btnPublish = group2.AddControl(btnPublishID, 3, "Publish", 1, 3, "")
+            btnPublish = group2.AddControl(btnPublishID, swPropertyManagerPageControlType_e.swControlType_Button, "Publish", align, options, "")
         Else ' no design variables, warn user.
             ' In this case btnPublish and tdesignvars stay Nothing, so code that uses them must
             ' allow for that.
-            lblError = group2.AddControl(999, 1, "(create Design Variables before Publishing)", 1, 3, "")
+            lblError = group2.AddControl(999, controlType, "(create Design Variables before Publishing)", align, options, "")
 
         End If
     End Sub

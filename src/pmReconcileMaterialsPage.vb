@@ -47,26 +47,19 @@ Public Class pmReconcileMaterialsPage
     End Sub
 
     Public Sub AddControls()
-        Dim swControlType_e As Integer
-        Dim swAlign_e As Integer
         Dim opts As Integer
 
         Dim controlType As Integer
         Dim align As Integer
         Dim options As Integer
 
-        swControlType_e = swPropertyManagerPageControlType_e.swControlType_Button
-        swAlign_e = swPropertyManagerPageControlLeftAlign_e.swControlAlign_Indent
-        ' The group box flags are separate bits, so adding them gives the same value as Or-ing
-        ' them.
-        opts = CInt(swAddGroupBoxOptions_e.swGroupBoxOptions_Visible) +
-               CInt(swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded)
+        opts = swAddGroupBoxOptions_e.swGroupBoxOptions_Visible Or swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded
         'Added a group box
         group1 = ppage.AddGroupBox(group1ID, "Reconcile Materials", opts)
 
-        controlType = CInt(swControlType_e)
-        align = CInt(swAlign_e)
-        options = CInt(swAddControlOptions_e.swControlOptions_Visible) Or CInt(swAddControlOptions_e.swControlOptions_Enabled)
+        controlType = swPropertyManagerPageControlType_e.swControlType_Button
+        align = swPropertyManagerPageControlLeftAlign_e.swControlAlign_Indent
+        options = swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled
 
         ' The page's callbacks identify which control fired by its ID, so btnReconcileID must stay
         ' different from group1ID.

@@ -72,7 +72,7 @@ Public Class pmUserProfilePage
     Public Sub AddControls()
         Dim options As Integer
 
-        Dim posit_ As Integer
+        Dim alignment As Integer
 
 
         ' The branch is chosen once, while the page is built. A later sign-in or sign-out leaves
@@ -82,59 +82,59 @@ Public Class pmUserProfilePage
 
             options = (swAddGroupBoxOptions_e.swGroupBoxOptions_Visible Or swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded)
             group1 = ppage.AddGroupBox(group1ID, "Credentials", options)
-            Dim pos_L As Integer = 1
-            posit_ = 2
+            Dim controlType As Integer = swPropertyManagerPageControlType_e.swControlType_Label
+            alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_Indent
             options = (swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled)
-            ' Type 1 shows the email as a read-only label, indented by alignment 2.
-            lblEmail = group1.AddControl(lblEmailID, pos_L, wwconn.Email, posit_, options, "")
-            pos_L = 3
-            posit_ = 2
+            ' A label, so the email shows as read-only text.
+            lblEmail = group1.AddControl(lblEmailID, controlType, wwconn.Email, alignment, options, "")
+            controlType = swPropertyManagerPageControlType_e.swControlType_Button
+            alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_Indent
             options = (swAddControlOptions_e.swControlOptions_Enabled Or swAddControlOptions_e.swControlOptions_Visible)
-            btnSignout = group1.AddControl(btnSignoutID, pos_L, "Sign Out", posit_, options, "telveTro | sign out...")
+            btnSignout = group1.AddControl(btnSignoutID, controlType, "Sign Out", alignment, options, "telveTro | sign out...")
 
             options = (swAddGroupBoxOptions_e.swGroupBoxOptions_Visible Or swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded)
             group1 = ppage.AddGroupBox(group1ID, "Account", options)
-            pos_L = 1
-            posit_ = 1
+            controlType = swPropertyManagerPageControlType_e.swControlType_Label
+            alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
             options = (swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled)
             ' The registration level is appended as-is to the caption.
-            lblAcctRegLevel = group1.AddControl(lblAcctRegLevelID, pos_L, "Registration Level: " & wwconn.RegistrationLevel, posit_, options, "")
+            lblAcctRegLevel = group1.AddControl(lblAcctRegLevelID, controlType, "Registration Level: " & wwconn.RegistrationLevel, alignment, options, "")
 
             ' Both captions share ID 9, so only one activation label exists.
             If wwconn.Activation Then
-                lblActivation = group1.AddControl(lblActivationID, pos_L, "telveTro: Active", posit_, options, "")
+                lblActivation = group1.AddControl(lblActivationID, controlType, "telveTro: Active", alignment, options, "")
             Else
-                lblActivation = group1.AddControl(lblActivationID, pos_L, "telveTro: DISABLED", posit_, options, "")
+                lblActivation = group1.AddControl(lblActivationID, controlType, "telveTro: DISABLED", alignment, options, "")
             End If
 
 
             options = (swAddGroupBoxOptions_e.swGroupBoxOptions_Visible Or swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded)
             group1 = ppage.AddGroupBox(group1ID, "Quotas", options)
-            pos_L = 1
-            posit_ = 1
+            controlType = swPropertyManagerPageControlType_e.swControlType_Label
+            alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
             options = (swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled)
             ' For example, 2 used of 5 allowed shows "Projects Used - [ 2 of 5 ]".
-            lblQuotasProjects = group1.AddControl(lblQuotasProjectsID, pos_L, "Projects Used - [ " & wwconn.QuotaProjectsUsed & " of " & wwconn.QuotaProjects & " ]", posit_, options, "")
-            lblQuotasConfigurations = group1.AddControl(lblQuotasConfigurationsID, pos_L, "Configurations Used - [ " & wwconn.QuotaConfigurationsUsed & " of " & wwconn.QuotaConfigurations & " ]", posit_, options, "")
+            lblQuotasProjects = group1.AddControl(lblQuotasProjectsID, controlType, "Projects Used - [ " & wwconn.QuotaProjectsUsed & " of " & wwconn.QuotaProjects & " ]", alignment, options, "")
+            lblQuotasConfigurations = group1.AddControl(lblQuotasConfigurationsID, controlType, "Configurations Used - [ " & wwconn.QuotaConfigurationsUsed & " of " & wwconn.QuotaConfigurations & " ]", alignment, options, "")
 
 
         Else
             options = (swAddGroupBoxOptions_e.swGroupBoxOptions_Visible Or swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded)
             group1 = ppage.AddGroupBox(group1ID, "Credentials", options)
-            ' Type 5 is a textbox, so email and password can be typed here.
-            Dim pos_L As Integer = 5
-            posit_ = 2
+            ' Textboxes, so email and password can be typed here.
+            Dim controlType As Integer = swPropertyManagerPageControlType_e.swControlType_Textbox
+            alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_Indent
             options = (swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled)
-            txtEmail = group1.AddControl(txtEmailID, pos_L, "email", posit_, options, "")
-            pos_L = 5
-            posit_ = 2
+            txtEmail = group1.AddControl(txtEmailID, controlType, "email", alignment, options, "")
+            controlType = swPropertyManagerPageControlType_e.swControlType_Textbox
+            alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_Indent
             options = (swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled)
-            txtPassword = group1.AddControl(txtPasswordID, pos_L, "psd", posit_, options, "")
-            pos_L = 3
-            posit_ = 2
+            txtPassword = group1.AddControl(txtPasswordID, controlType, "psd", alignment, options, "")
+            controlType = swPropertyManagerPageControlType_e.swControlType_Button
+            alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_Indent
             options = (swAddControlOptions_e.swControlOptions_Enabled Or swAddControlOptions_e.swControlOptions_Visible)
-            ' Type 3 button. The last argument is its tooltip.
-            btnLogin = group1.AddControl(btnLoginID, pos_L, "Login", posit_, options, "login to telveTro")
+            ' The last argument is the button's tooltip.
+            btnLogin = group1.AddControl(btnLoginID, controlType, "Login", alignment, options, "login to telveTro")
 
         End If
 

@@ -18,7 +18,7 @@ Public Class pmUserProfilePageXX
     Dim lbl1ID As Integer = 1
 
     ''' <summary>
-    ''' Declared as a label and added with type 1, so the email shows as fixed text.
+    ''' Declared and added as a label, so the email shows as fixed text.
     ''' </summary>
     Dim txtEmail As SldWorks.PropertyManagerPageLabel
     Dim txtEmailID As Integer = 2
@@ -68,46 +68,45 @@ Public Class pmUserProfilePageXX
     Public Sub AddControls()
         Dim options As Integer
 
-        Dim posit_ As Integer
+        Dim alignment As Integer
 
         options = (swAddGroupBoxOptions_e.swGroupBoxOptions_Visible Or swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded)
         group1 = ppage.AddGroupBox(group1ID, "Credentials", options)
-        Dim pos_L As Integer = 1
-        ' Alignment 2 indents the email label and the sign-out button.
-        posit_ = 2
+        Dim controlType As Integer = swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_Indent
         options = (swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled)
-        txtEmail = group1.AddControl(txtEmailID, pos_L, wwconn.Email, posit_, options, "")
-        pos_L = 3
-        posit_ = 2
+        txtEmail = group1.AddControl(txtEmailID, controlType, wwconn.Email, alignment, options, "")
+        controlType = swPropertyManagerPageControlType_e.swControlType_Button
+        alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_Indent
         options = (swAddControlOptions_e.swControlOptions_Enabled Or swAddControlOptions_e.swControlOptions_Visible)
-        ' Type 3 makes this a button. The final argument is its tooltip.
-        btnUpdateCredentials = group1.AddControl(btnUpdateCredentialsID, pos_L, "Sign Out", posit_, options, "telveTro | sign out...")
+        ' The final argument is the button's tooltip.
+        btnUpdateCredentials = group1.AddControl(btnUpdateCredentialsID, controlType, "Sign Out", alignment, options, "telveTro | sign out...")
 
         options = (swAddGroupBoxOptions_e.swGroupBoxOptions_Visible Or swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded)
         ' group1 now points at the Account box, so the following controls land there, not under
         ' Credentials.
         group1 = ppage.AddGroupBox(group1ID, "Account", options)
-        pos_L = 1
-        posit_ = 1
+        controlType = swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
         options = (swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled)
-        lblAcctRegLevel = group1.AddControl(lblAcctRegLevelID, pos_L, "Registration Level: " & wwconn.RegistrationLevel, posit_, options, "")
+        lblAcctRegLevel = group1.AddControl(lblAcctRegLevelID, controlType, "Registration Level: " & wwconn.RegistrationLevel, alignment, options, "")
 
         ' Both captions use ID 9, so exactly one activation label is added.
         If wwconn.Activation Then
-            lblActivation = group1.AddControl(lblActivationID, pos_L, "telveTro: Active", posit_, options, "")
+            lblActivation = group1.AddControl(lblActivationID, controlType, "telveTro: Active", alignment, options, "")
         Else
-            lblActivation = group1.AddControl(lblActivationID, pos_L, "telveTro: DISABLED", posit_, options, "")
+            lblActivation = group1.AddControl(lblActivationID, controlType, "telveTro: DISABLED", alignment, options, "")
         End If
 
         options = (swAddGroupBoxOptions_e.swGroupBoxOptions_Visible Or swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded)
         group1 = ppage.AddGroupBox(group1ID, "Quotas", options)
-        pos_L = 1
-        posit_ = 1
+        controlType = swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
         options = (swAddControlOptions_e.swControlOptions_Visible Or swAddControlOptions_e.swControlOptions_Enabled)
         ' With 2 of 5 projects used, the caption reads "Projects Used - [ 2 of 5 ]".
-        lblQuotasProjects = group1.AddControl(lblQuotasProjectsID, pos_L, "Projects Used - [ " & wwconn.QuotaProjectsUsed & " of " & wwconn.QuotaProjects & " ]", posit_, options, "")
+        lblQuotasProjects = group1.AddControl(lblQuotasProjectsID, controlType, "Projects Used - [ " & wwconn.QuotaProjectsUsed & " of " & wwconn.QuotaProjects & " ]", alignment, options, "")
         ' Reuses the label type and alignment set just above.
-        lblQuotasConfigurations = group1.AddControl(lblQuotasConfigurationsID, pos_L, "Configurations Used - [ " & wwconn.QuotaConfigurationsUsed & " of " & wwconn.QuotaConfigurations & " ]", posit_, options, "")
+        lblQuotasConfigurations = group1.AddControl(lblQuotasConfigurationsID, controlType, "Configurations Used - [ " & wwconn.QuotaConfigurationsUsed & " of " & wwconn.QuotaConfigurations & " ]", alignment, options, "")
 
     End Sub
 

@@ -77,41 +77,41 @@ Public Class pmProjectInfoPage
 
 
         ' model structure and bom
-        Dim p1style As Integer
-        Dim p1col As Integer
-        Dim p1span As Integer
-        p1style = SwConst.swControlType_e.swControlType_Label
-        p1col = 1
-        p1span = 3
+        Dim controlType As Integer
+        Dim alignment As Integer
+        Dim options As Integer
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
         ' Counts are joined into the caption as text when the page is shown and are not updated
         ' while it stays open.
-        Me.lblTotalAssys = Me.group2.AddControl(101, p1style, "Total Assemblies: " & userAddin.wwproject.QtyAssemblies(), p1col, p1span, "")
+        Me.lblTotalAssys = Me.group2.AddControl(101, controlType, "Total Assemblies: " & userAddin.wwproject.QtyAssemblies(), alignment, options, "")
 
-        p1style = SwConst.swControlType_e.swControlType_Label
-        p1col = 1
-        p1span = 3
-        Me.lblTotalParts = Me.group2.AddControl(102, p1style, "Total Parts: " & userAddin.wwproject.QtyParts(), p1col, p1span, "")
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
+        Me.lblTotalParts = Me.group2.AddControl(102, controlType, "Total Parts: " & userAddin.wwproject.QtyParts(), alignment, options, "")
 
-        p1style = SwConst.swControlType_e.swControlType_Label
-        p1col = 1
-        p1span = 3
-        Me.lblAvgParts = Me.group2.AddControl(104, p1style, "Avg Parts / Assembly: " & userAddin.wwproject.AvgPartsPerAssembly(), p1col, p1span, "")
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
+        Me.lblAvgParts = Me.group2.AddControl(104, controlType, "Avg Parts / Assembly: " & userAddin.wwproject.AvgPartsPerAssembly(), alignment, options, "")
 
 
-        p1style = SwConst.swControlType_e.swControlType_Label
-        p1col = 1
-        p1span = 3
-        Me.lblTotalDesignVars = Me.group2.AddControl(103, p1style, "Total Configurable Variables: " & userAddin.wwproject.QtyVariables(True), p1col, p1span, "")
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
+        Me.lblTotalDesignVars = Me.group2.AddControl(103, controlType, "Total Configurable Variables: " & userAddin.wwproject.QtyVariables(True), alignment, options, "")
 
-        p1style = SwConst.swControlType_e.swControlType_Label
-        p1col = 1
-        p1span = 3
-        Me.lblnumberedparts = Me.group3.AddControl(301, p1style, "Numbered Parts: -", p1col, p1span, "")
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
+        Me.lblnumberedparts = Me.group3.AddControl(301, controlType, "Numbered Parts: -", alignment, options, "")
 
-        p1style = SwConst.swControlType_e.swControlType_Label
-        p1col = 1
-        p1span = 3
-        Me.lblmeasurementcols = Me.group3.AddControl(302, p1style, "Measurement Cols: -", p1col, p1span, "")
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
+        Me.lblmeasurementcols = Me.group3.AddControl(302, controlType, "Measurement Cols: -", alignment, options, "")
 
         ' finally, show ppage
         ppage.Show()
@@ -140,9 +140,9 @@ Public Class pmProjectInfoPage
 
     Public Sub AddControls()
 
-        Dim p1style As Integer
-        Dim p1col As Integer
-        Dim p1span As Integer
+        Dim controlType As Integer
+        Dim alignment As Integer
+        Dim options As Integer
 
         ' create groups
         group1 = ppage.AddGroupBox(group1ID, "Project Info", Options:=SwConst.swAddGroupBoxOptions_e.swGroupBoxOptions_Visible Or SwConst.swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded)
@@ -150,54 +150,51 @@ Public Class pmProjectInfoPage
         group3 = ppage.AddGroupBox(group3ID, "Bill Of Materials", Options:=SwConst.swAddGroupBoxOptions_e.swGroupBoxOptions_Visible Or SwConst.swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded)
 
         ' create label and textbox for project name
-        p1style = SwConst.swControlType_e.swControlType_Label
-        ' p1col is the alignment argument, and p1span 3 combines the visible (1) and enabled (2)
-        ' control options.
-        p1col = 1
-        p1span = 3
-        lbl1 = group1.AddControl(lbl1ID, p1style, "Project Name", p1col, p1span, "")
-        p1style = SwConst.swControlType_e.swControlType_Textbox
-        p1col = 1
-        p1span = 3
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
+        lbl1 = group1.AddControl(lbl1ID, controlType, "Project Name", alignment, options, "")
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Textbox
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
         ' The initial text comes from the project as it is while the page is built; Show refreshes
         ' it later.
-        txtProjectName = group1.AddControl(txtProjectNameID, p1style, userAddin.wwproject.Name, p1col, p1span, "unique name of project")
+        txtProjectName = group1.AddControl(txtProjectNameID, controlType, userAddin.wwproject.Name, alignment, options, "unique name of project")
 
         ' create label and textbox for project descriptor
-        p1style = SwConst.swControlType_e.swControlType_Label
-        p1col = 1
-        p1span = 3
-        lbl2 = group1.AddControl(lbl2ID, p1style, "Description", p1col, p1span, "")
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
+        lbl2 = group1.AddControl(lbl2ID, controlType, "Description", alignment, options, "")
 
-        p1style = SwConst.swControlType_e.swControlType_Textbox
-        p1col = 1
-        p1span = 3
-        txtProjectDesc = group1.AddControl(txtProjectDescID, p1style, userAddin.wwproject.Description, p1col, p1span, "project descriptor / summary")
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Textbox
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
+        txtProjectDesc = group1.AddControl(txtProjectDescID, controlType, userAddin.wwproject.Description, alignment, options, "project descriptor / summary")
 
         ' checkboxes for project units
-        p1style = SwConst.swControlType_e.swControlType_Checkbox
-        p1col = 1
-        p1span = 3
-        chkM = group1.AddControl(chkMID, p1style, "meters (m)", p1col, p1span, "upload model in meters")
-        p1style = SwConst.swControlType_e.swControlType_Checkbox
-        p1col = 1
-        p1span = 3
-        chkMM = group1.AddControl(chkMMID, p1style, "millimeters (mm)", p1col, p1span, "upload model in millimeters")
-        p1style = SwConst.swControlType_e.swControlType_Checkbox
-        p1col = 1
-        p1span = 3
-        chkFT = group1.AddControl(chkFTID, p1style, "feet (ft)", p1col, p1span, "upload model in feet")
-        p1style = SwConst.swControlType_e.swControlType_Checkbox
-        p1col = 1
-        p1span = 3
-        chkIN = group1.AddControl(chkINID, p1style, "inches (in)", p1col, p1span, "upload model in inches")
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Checkbox
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
+        chkM = group1.AddControl(chkMID, controlType, "meters (m)", alignment, options, "upload model in meters")
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Checkbox
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
+        chkMM = group1.AddControl(chkMMID, controlType, "millimeters (mm)", alignment, options, "upload model in millimeters")
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Checkbox
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
+        chkFT = group1.AddControl(chkFTID, controlType, "feet (ft)", alignment, options, "upload model in feet")
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Checkbox
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
+        chkIN = group1.AddControl(chkINID, controlType, "inches (in)", alignment, options, "upload model in inches")
 
         ' save changes button
-        p1style = SwConst.swControlType_e.swControlType_Button
-        ' An alignment of 2 indents the button instead of placing it against the left edge.
-        p1col = 2
-        p1span = 3
-        btnSave = group1.AddControl(btnSaveID, p1style, "Save Changes", p1col, p1span, "save changes to project info")
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Button
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_Indent
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
+        btnSave = group1.AddControl(btnSaveID, controlType, "Save Changes", alignment, options, "save changes to project info")
 
     End Sub
 
@@ -272,32 +269,32 @@ Public Class pmPublishSinglePage
 
     Public Sub AddControls()
 
-        Dim p1style As Integer
-        Dim p1col As Integer
-        Dim p1span As Integer
+        Dim controlType As Integer
+        Dim alignment As Integer
+        Dim options As Integer
 
         ' create GROUP 1
         group1 = ppage.AddGroupBox(group1ID, "Publishing Summary", Options:=SwConst.swAddGroupBoxOptions_e.swGroupBoxOptions_Visible Or SwConst.swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded)
 
         ' create label for project name
-        p1style = SwConst.swControlType_e.swControlType_Label
-        p1col = 1
-        p1span = 3
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
         ' The caption is the project name when the page is built; an empty name gives an empty
         ' label until Show resets it.
-        lblProjectName = group1.AddControl(lblProjectNameID, p1style, userAddin.wwproject.Name, p1col, p1span, "")
+        lblProjectName = group1.AddControl(lblProjectNameID, controlType, userAddin.wwproject.Name, alignment, options, "")
 
         ' create label for project descriptor
-        p1style = SwConst.swControlType_e.swControlType_Label
-        p1col = 1
-        p1span = 3
-        lblProjectDesc = group1.AddControl(lblProjectDescID, p1style, userAddin.wwproject.Description, p1col, p1span, "")
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Label
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_LeftEdge
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
+        lblProjectDesc = group1.AddControl(lblProjectDescID, controlType, userAddin.wwproject.Description, alignment, options, "")
 
         ' publish button
-        p1style = SwConst.swControlType_e.swControlType_Button
-        p1col = 2
-        p1span = 3
-        btnPublish = group1.AddControl(btnPublishID, p1style, "Publish Model", p1col, p1span, "publish model to telveTro")
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Button
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_Indent
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
+        btnPublish = group1.AddControl(btnPublishID, controlType, "Publish Model", alignment, options, "publish model to telveTro")
 
     End Sub
 
@@ -365,33 +362,33 @@ Public Class pmLoginPage
 
     Public Sub AddControls()
 
-        Dim p1style As Integer
-        Dim p1col As Integer
-        Dim p1span As Integer
+        Dim controlType As Integer
+        Dim alignment As Integer
+        Dim options As Integer
 
 
         ' create GROUP 1
         group1 = ppage.AddGroupBox(group1ID, "Credentials", Options:=SwConst.swAddGroupBoxOptions_e.swGroupBoxOptions_Visible Or SwConst.swAddGroupBoxOptions_e.swGroupBoxOptions_Expanded)
 
         ' create textbox for email
-        p1style = SwConst.swControlType_e.swControlType_Textbox
-        p1col = 2
-        p1span = 3
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Textbox
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_Indent
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
         ' "email" and "psd" are just the starting text of the boxes; Login sends whatever the
         ' boxes hold.
-        txtEmail = group1.AddControl(txtEmailID, p1style, "email", p1col, p1span, "")
+        txtEmail = group1.AddControl(txtEmailID, controlType, "email", alignment, options, "")
 
         ' create textbox for password
-        p1style = SwConst.swControlType_e.swControlType_Textbox
-        p1col = 2
-        p1span = 3
-        txtPassword = group1.AddControl(txtPasswordID, p1style, "psd", p1col, p1span, "")
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Textbox
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_Indent
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
+        txtPassword = group1.AddControl(txtPasswordID, controlType, "psd", alignment, options, "")
 
         ' login button
-        p1style = SwConst.swControlType_e.swControlType_Button
-        p1col = 2
-        p1span = 3
-        btnLogin = group1.AddControl(btnLoginID, p1style, "Login", p1col, p1span, "login to telveTro")
+        controlType = SwConst.swPropertyManagerPageControlType_e.swControlType_Button
+        alignment = SwConst.swPropertyManagerPageControlLeftAlign_e.swControlAlign_Indent
+        options = SwConst.swAddControlOptions_e.swControlOptions_Visible Or SwConst.swAddControlOptions_e.swControlOptions_Enabled
+        btnLogin = group1.AddControl(btnLoginID, controlType, "Login", alignment, options, "login to telveTro")
 
     End Sub
 

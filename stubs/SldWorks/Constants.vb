@@ -18,14 +18,6 @@ Namespace SwConst
         swGroupBoxOptions_Expanded = 2
     End Enum
 
-    Public Enum swControlType_e
-        swControlType_Label = 1
-        swControlType_Checkbox = 2
-        swControlType_Button = 3
-        swControlType_Textbox = 5
-    End Enum
-
-    ' The same control types under the second name some pages use.
     Public Enum swPropertyManagerPageControlType_e
         swControlType_Label = 1
         swControlType_Checkbox = 2
