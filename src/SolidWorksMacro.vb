@@ -1,5 +1,5 @@
-Imports SldWorks.swconst
-Imports SldWorks.swpublished
+Imports SwConst
+Imports SwPublished
 Imports System.Collections
 Imports System.Diagnostics
 

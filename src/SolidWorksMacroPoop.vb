@@ -1,5 +1,5 @@
-Imports SldWorks.swconst
-Imports SldWorks.swpublished
+Imports SwConst
+Imports SwPublished
 Imports System.Collections
 Imports System.Diagnostics
 
@@ -15,7 +15,7 @@ Friend Class SolidWorksMacroPoop
         Dim swPart As SldWorks.PartDoc
         Dim swFeat As SldWorks.Feature
         Dim swSensor As SldWorks.Sensor
-        Dim Value, new_value, d As Double
+        Dim Value As Double
         Dim swSenDispDimFD As SldWorks.DimensionSensorData
         Dim swDispDim As SldWorks.DisplayDimension
         Dim swDim As SldWorks.Dimension

@@ -380,15 +380,9 @@ Public Class c3D_Part
         Dim swConfigMgr As SldWorks.ConfigurationManager
         Dim swConfig As SldWorks.Configuration
         Dim swRootComp As SldWorks.Component2
-        Dim vChildComp As Object
-        Dim swChildComp As SldWorks.Component2
         Dim nLevel As Long
-        Dim sPadStr As String
         Dim nPartOrig As Double
         Dim nPartAfterInPlace As Double
-        Dim bRet As Boolean
-        Dim swFeatMgr As SldWorks.FeatureManager
-        Dim eFeat As SldWorks.Feature
 
         nLevel = 1
 

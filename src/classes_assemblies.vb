@@ -433,8 +433,6 @@ Done:
     ''' every variable is at its end, nothing changes and no rebuild happens.
     ''' </summary>
     Public Sub SetModelToNext()
-        Dim update As Boolean = False
-
         '/ loop through all design variables until we hit one not at the end 
         For i = 0 To (UBound(tdesignvars))
             If tdesignvars(i).EndOfList = False Then

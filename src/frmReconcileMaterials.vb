@@ -88,15 +88,14 @@ Public Class frmReconcileMaterials
 
         Me.trvSW.Nodes.Clear()
 
-        Dim dbabase_font As New Font("Microsoft Sans Serif", 10, FontStyle.Underline)
+        Dim dbase_font As New Font("Microsoft Sans Serif", 10, FontStyle.Underline)
         Dim groups_font As New Font("Microsoft Sans Serif", 10, FontStyle.Regular)
         Dim materials_font As New Font("Microsoft Sans Serif", 8, FontStyle.Regular)
 
         If IsNothing(Me.swmats.MaterialsDatabases) = False Then
             For Each swdbase As c3D_MaterialsDatabase In Me.swmats.MaterialsDatabases
                 Dim dbase_node As TreeNode = Me.trvSW.Nodes.Add(swdbase.Name)
-                dbase_node.NodeFont = dbabase_font
-                dbase_node.Text = dbase_node.Text
+                dbase_node.NodeFont = dbase_font
                 If swdbase.c3d_match = True Then
                     dbase_node.ForeColor = Color.DarkBlue
                 End If
@@ -148,15 +147,14 @@ Public Class frmReconcileMaterials
         ' was loaded last, file or server.
         Me.lblUpdated.Text = "Last Updated: " & Me.c3dmats.LastUpdated
 
-        Dim dbabase_font As New Font("Microsoft Sans Serif", 10, FontStyle.Underline)
+        Dim dbase_font As New Font("Microsoft Sans Serif", 10, FontStyle.Underline)
         Dim groups_font As New Font("Microsoft Sans Serif", 10, FontStyle.Regular)
         Dim materials_font As New Font("Microsoft Sans Serif", 8, FontStyle.Regular)
 
         If IsNothing(Me.c3dmats.MaterialsDatabases) = False Then
             For Each c3ddbase As c3D_MaterialsDatabase In Me.c3dmats.MaterialsDatabases
                 Dim dbase_node As TreeNode = Me.trvC3D.Nodes.Add(c3ddbase.Name)
-                dbase_node.NodeFont = dbabase_font
-                dbase_node.Text = dbase_node.Text
+                dbase_node.NodeFont = dbase_font
                 dbase_node.Tag = c3ddbase.c3d_id
                 If c3ddbase.c3d_match = True Then
                     dbase_node.ForeColor = Color.DarkBlue
@@ -214,7 +212,6 @@ Public Class frmReconcileMaterials
     Private Sub cmdUpload_Click(sender As Object, e As EventArgs) Handles cmdUpload.Click
 
         userAddin.SetStatusBarText("telveTro | uploading materials to server...")
-        Dim dbase_enabled As Boolean = False
         Me.Cursor = Cursors.WaitCursor
         Upload_SelectedMaterials()
         ' Refreshing after the upload re-reconciles the trees, so the newly saved entries show as
