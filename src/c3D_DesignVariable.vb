@@ -1,4 +1,4 @@
-Partial Public Class c3D_DesignVariable
+Public Class c3D_DesignVariable
 
     ''' <summary>
     ''' One numeric equation variable that can be stepped from ValueMin to ValueMax. Step 0 means

@@ -86,19 +86,15 @@ Public Class c3D_Part
     Public Function LoadMaterialFromModelDoc(ByRef matdbs As c3D_MaterialsDatabaseCollection) As c3D_Material
 
 
-        Dim lmaterial As New c3D_Material
         ' Requires a part document, since the model is cast to PartDoc. The material is read for
         ' the "Default" configuration only.
         Dim partdoc As SldWorks.PartDoc = tpartmodeldoc
         Dim materialname, databasename As String
         ' The database name comes back through the ByRef second argument, while the material name
         ' is the return value.
-        partdoc.GetMaterialPropertyName2("Default", databasename)
         materialname = partdoc.GetMaterialPropertyName2("Default", databasename)
 
-        lmaterial = matdbs.ReturnByName(materialname, databasename)
-
-        Return lmaterial
+        Return matdbs.ReturnByName(materialname, databasename)
     End Function
 
     ''' <summary>
@@ -169,10 +165,8 @@ Public Class c3D_Part
             If ftype = "Sensor" Then
                 Dim oSensor As SldWorks.Sensor
                 oSensor = eFeat.GetSpecificFeature2
-                Dim oOptions As Boolean
                 ' The sensor is updated before its value is read, so the stored value is current.
-                ' The returned flag is not used.
-                oOptions = oSensor.UpdateSensor
+                oSensor.UpdateSensor()
                 If TypeOf (oSensor.GetSensorFeatureData) Is SldWorks.DimensionSensorData Then
                     Dim sensorValue As Double
                     With CType(oSensor.GetSensorFeatureData, SldWorks.DimensionSensorData)
@@ -205,12 +199,8 @@ Public Class c3D_Part
         ' part onlh
         Dim swFeatMgr As SldWorks.FeatureManager = tpartmodeldoc.FeatureManager
         Dim eFeat As SldWorks.Feature
-        Dim fname As String
-        Dim ftype As String
 
         For Each eFeat In swFeatMgr.GetFeatures(False)
-            fname = eFeat.Name
-            ftype = eFeat.GetTypeName
             If eFeat.GetTypeName = "CutListFolder" Then
                 Debug.Print(eFeat.Name)
 
@@ -316,10 +306,10 @@ Public Class c3D_Part
 
     ReadOnly Property QtyDesignVariables(Optional ByVal toplevelonly As Boolean = True) As Integer
         Get
-            Dim tasycount As Integer = 0
+            Dim tqty As Integer = 0
             ' The count of variables: three variables give 3, none gives 0.
-            If Not tdesignvars Is Nothing Then tasycount = UBound(tdesignvars) + 1
-            Return tasycount
+            If Not tdesignvars Is Nothing Then tqty = UBound(tdesignvars) + 1
+            Return tqty
         End Get
     End Property
 
@@ -349,9 +339,9 @@ Public Class c3D_Part
 
     ReadOnly Property QtyPartProperties(Optional ByVal toplevelonly As Boolean = True) As Integer
         Get
-            Dim tasycount As Integer = 0
-            If Not tpartproperties Is Nothing Then tasycount = UBound(tpartproperties)
-            Return tasycount
+            Dim tqty As Integer = 0
+            If Not tpartproperties Is Nothing Then tqty = UBound(tpartproperties)
+            Return tqty
         End Get
     End Property
 
@@ -363,8 +353,7 @@ Public Class c3D_Part
 
     ReadOnly Property QtyMaterials(Optional ByVal toplevelonly As Boolean = True) As Integer
         Get
-            Dim tasycount As Integer = 0
-            Return tasycount
+            Return 0
         End Get
     End Property
 
@@ -503,20 +492,20 @@ Public Class c3D_Part
     ''' Prefers the parent assembly's id, building it on demand through wwconn. Falls back to the
     ''' project id for a part with no parent, and returns Nothing when neither exists.
     ''' </summary>
-    Public Function RetreiveModelID(ByRef wwconn As c3D_Connection) As String
+    Public Function RetrieveModelID(ByRef wwconn As c3D_Connection) As String
         'IMPORTANT FOR STL to webWORKS process!
-        Dim retreivedid As String = Nothing
+        Dim retrievedid As String = Nothing
 
         If Not ParentAssembly Is Nothing Then
             ' Comparing a String to Nothing with "=" is also true for an empty string, so an empty
             ' id triggers a build as well.
             If ParentAssembly.webWORKS_modelid = Nothing Then ParentAssembly.BuildwebWORKSAssembly(wwconn)
-            retreivedid = ParentAssembly.webWORKS_modelid
+            retrievedid = ParentAssembly.webWORKS_modelid
         ElseIf Not tproject Is Nothing Then
-            retreivedid = tproject.ProjectModelID
+            retrievedid = tproject.ProjectModelID
         End If
 
-        Return retreivedid
+        Return retrievedid
     End Function
 
 End Class

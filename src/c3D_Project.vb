@@ -134,8 +134,7 @@ Public Class c3D_Project
                 If Not trootassy.SubAssemblies Is Nothing Then
                     For Each asy In trootassy.SubAssemblies
                         tasycount += 1
-                        Dim temp As Integer = asy.QtyAssemblies
-                        tasycount += temp
+                        tasycount += asy.QtyAssemblies
                     Next
                 Else
                     tasycount = 1
@@ -152,8 +151,7 @@ Public Class c3D_Project
 
                 If Not trootassy.SubAssemblies Is Nothing Then
                     For Each asy In trootassy.SubAssemblies
-                        Dim temp As Integer = asy.QtyParts
-                        tpartcount += temp
+                        tpartcount += asy.QtyParts
                     Next
                 End If
 
@@ -176,11 +174,9 @@ Public Class c3D_Project
             tpartcount = QtyParts(toplevelonly)
             Dim tasycount As Integer
             tasycount = QtyAssemblies(toplevelonly)
-            Dim temp As Integer
-            ' "/" divides as Double, and the Integer assignment rounds half to even. So 7 parts
-            ' over 2 assemblies gives 4, and 5 over 2 gives 2.
-            temp = tpartcount / tasycount
-            Return temp
+            ' "/" divides as Double, and the Integer result rounds half to even. So 7 parts over 2
+            ' assemblies gives 4, and 5 over 2 gives 2.
+            Return tpartcount / tasycount
         End Get
     End Property
 
@@ -306,8 +302,6 @@ Public Class c3D_Project
 
     Public Sub SetModelToDefault()
         If Not trootassy Is Nothing Then trootassy.SetModelToDefault()
-        If Not trootpart Is Nothing Then
-        End If
     End Sub
 
     ''' <summary>

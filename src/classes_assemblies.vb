@@ -84,8 +84,7 @@ Public Class c3D_Assembly
             ' Components without a model document are skipped and appear in neither list.
             If component_modeldoc Is Nothing Then Continue For
 
-            ' The values 1 and 2 are the API's document types for part and assembly.
-            If component_modeldoc.GetType = 2 Then
+            If component_modeldoc.GetType = swDocumentTypes_e.swDocASSEMBLY Then
                 Dim subassy As New c3D_Assembly(tproject, Me)
                 Dim rootname As String = ""
                 ' Names accumulate down the tree with spaces, for example "Sub-1" and then "Sub-1
@@ -106,7 +105,7 @@ Public Class c3D_Assembly
                 ' New entries go at the end, so order follows the component order returned by the
                 ' model.
                 tsubassemblies(UBound(tsubassemblies)) = subassy
-            ElseIf component_modeldoc.GetType = 1 Then
+            ElseIf component_modeldoc.GetType = swDocumentTypes_e.swDocPART Then
                 Dim subpart As New c3D_Part(tproject, Me)
                 subpart.LoadFromModelDoc(component_modeldoc, matdbs)
 
@@ -137,19 +136,17 @@ Public Class c3D_Assembly
         If Parts IsNot Nothing Then
             For Each p As c3D_Part In Parts
                 If p.ComponentReferenceName = component_name Then
-                    tpart = p
-                    GoTo Done
+                    Return p
                 End If
             Next
         End If
         If SubAssemblies IsNot Nothing Then
             For Each sa As c3D_Assembly In SubAssemblies
                 tpart = sa.ReturnPartByComponentName(component_name)
-                If tpart IsNot Nothing Then GoTo Done
+                If tpart IsNot Nothing Then Return tpart
             Next
         End If
 
-Done:
         Return tpart
     End Function
 
@@ -275,8 +272,7 @@ Done:
 
             If tsubassemblies IsNot Nothing Then
                 For Each sa As c3D_Assembly In tsubassemblies
-                    Dim qty2 As Integer = sa.QtyParts
-                    tqty += qty2
+                    tqty += sa.QtyParts
                 Next
             End If
 
@@ -336,8 +332,6 @@ Done:
                 If alldesvars.Count > 0 Then Return alldesvars.ToArray()
             End If
 
-            If tdesignvars IsNot Nothing Then
-            End If
             tdesvars = tdesignvars
 
             Return tdesvars
