@@ -244,9 +244,7 @@ Public Class c3D_Material_SwatchColor_Optical
 
         ' Always returns False. The optical values are compared by
         ' c3D_Material_SwatchColor.CheckForDifferences instead.
-        Dim needsToSync As Boolean = False
-
-        Return needsToSync
+        Return False
     End Function
 
 End Class
